@@ -931,7 +931,7 @@ Public NotInheritable Class ConversorHelper
     ''' <param name="pobjStream">Stream a convertir</param>
     ''' <returns>Contenido del stream como texto</returns>
     ''' <remarks></remarks>
-    Public Shared Function StreamToString(ByVal pobjStream As IO.Stream) As String
+    Public Shared Function StreamToString(ByVal pobjStream As System.IO.Stream) As String
         Dim strRet As String = Nothing
         Try
             If pobjStream IsNot Nothing Then

@@ -179,7 +179,7 @@ Public Class Funciones
     ''' <param name="columna">Columna donde se encuentra el campo de tipo XML.</param>
     ''' <returns>Un XmlReader relacionado con el atributo leido de la base de datos.</returns>
     ''' *****************************************************************************
-    Public Shared Function ConvierteSqlXml(ByVal r As IDataRecord, ByVal columna As Integer) As Xml.XmlReader
+    Public Shared Function ConvierteSqlXml(ByVal r As IDataRecord, ByVal columna As Integer) As System.Xml.XmlReader
         Dim objSqlXml As SqlTypes.SqlXml = Nothing
 
         Try

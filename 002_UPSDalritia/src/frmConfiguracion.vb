@@ -138,7 +138,7 @@ Public Class frmConfiguracion
 
     End Sub
 
-    Private Sub txtTiempoPooling_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtTiempoPooling_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtTiempoPooling.KeyPress
         Dim number As Integer
         If Int32.TryParse(e.KeyChar, number) Then
             ' number was successfully parsed. 
@@ -169,7 +169,7 @@ Public Class frmConfiguracion
 
     End Sub
 
-    Private Sub txtTiempoDesdeFalloEntrada_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtTiempoDesdeFalloEntrada_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtTiempoDesdeFalloEntrada.KeyPress
         Dim number As Integer
         If Int32.TryParse(e.KeyChar, number) Then
             ' number was successfully parsed. 
@@ -200,7 +200,7 @@ Public Class frmConfiguracion
 
     End Sub
 
-    Private Sub txtTiempoDesdeBatBaja_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtTiempoDesdeBatBaja_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtTiempoDesdeBatBaja.KeyPress
         Dim number As Integer
         If Int32.TryParse(e.KeyChar, number) Then
             ' number was successfully parsed. 
@@ -227,7 +227,7 @@ Public Class frmConfiguracion
 
     End Sub
 
-    Private Sub txtTiempoDesdeBatBaja_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub txtTiempoDesdeBatBaja_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtTiempoDesdeBatBaja.Validating
         ValidaTiempos(sender)
     End Sub
 
@@ -263,11 +263,11 @@ Public Class frmConfiguracion
 
     End Function
 
-    Private Sub txtTiempoDesdeFalloEntrada_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub txtTiempoDesdeFalloEntrada_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtTiempoDesdeFalloEntrada.Validating
         ValidaTiempos(sender)
     End Sub
 
-    Private Sub txtTiempoPooling_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub txtTiempoPooling_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtTiempoPooling.Validating
         ValidaTiempos(sender)
     End Sub
 

@@ -257,7 +257,7 @@ Public Class frmPrincipal
                         TrazaLog.Debug("AVISO FIN DE AUTONOMÍA")
                         lbEstado.Text = "AVISO FIN DE AUTONOMÍA"
 
-                        System.Diagnostics.Process.Start("shutdown.exe", " -s -t 0 -f")
+                        If (bApagadoFinAutonomia = True) Then System.Diagnostics.Process.Start("shutdown.exe", " -s -t 0 -f")
 
                     End If
 

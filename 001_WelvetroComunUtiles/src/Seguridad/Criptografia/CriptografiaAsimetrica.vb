@@ -178,7 +178,7 @@ Namespace Seguridad.Criptografia
 
                     If Not String.IsNullOrEmpty(pstrClavePrivada) Then
 
-                        Using objFichero As New IO.FileStream(pstrFichero, IO.FileMode.Open, IO.FileAccess.Read)
+                        Using objFichero As New System.IO.FileStream(pstrFichero, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                             'Transformo el fichero en un array de bytes
                             arrFichero = Funciones.StreamToArrayBytes(objFichero)
@@ -219,7 +219,7 @@ Namespace Seguridad.Criptografia
 
                 Throw New CriptografiaAsimetricaEncriptarException(objEx)
 
-            Catch objEx As IO.IOException
+            Catch objEx As System.IO.IOException
 
                 Throw New CriptografiaAsimetricaEncriptarException(objEx)
 
@@ -302,9 +302,9 @@ Namespace Seguridad.Criptografia
 
             Try
 
-                If Not String.IsNullOrEmpty(pstrFichero) AndAlso IO.File.Exists(pstrFichero) Then
+                If Not String.IsNullOrEmpty(pstrFichero) AndAlso System.IO.File.Exists(pstrFichero) Then
 
-                    Using fs As New IO.FileStream(pstrFichero, IO.FileMode.Open, IO.FileAccess.Read)
+                    Using fs As New System.IO.FileStream(pstrFichero, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                         Using objHash As HashAlgorithm = Me.CrearHash()
 
@@ -328,7 +328,7 @@ Namespace Seguridad.Criptografia
 
                 Throw
 
-            Catch objEx As IO.IOException
+            Catch objEx As System.IO.IOException
 
                 Throw New CriptografiaAsimetricaEncriptarException(objEx)
 
@@ -443,7 +443,7 @@ Namespace Seguridad.Criptografia
                         'Creo la codificacion
                         objCodificacion = New UTF8Encoding
 
-                        Using objFichero As New IO.FileStream(pstrFichero, IO.FileMode.Open, IO.FileAccess.Read)
+                        Using objFichero As New System.IO.FileStream(pstrFichero, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                             'Transformo el fichero en un array de bytes
                             arrFichero = Funciones.StreamToArrayBytes(objFichero)
@@ -484,7 +484,7 @@ Namespace Seguridad.Criptografia
 
                 Throw New CriptografiaAsimetricaDesencriptarException(objEx)
 
-            Catch objEx As IO.IOException
+            Catch objEx As System.IO.IOException
 
                 Throw New CriptografiaAsimetricaDesencriptarException(objEx)
 
@@ -1632,6 +1632,118 @@ Namespace Seguridad.Criptografia
         ''' </summary>
         ''' <remarks></remarks>
         Private Const MENSAJE As String = "Error en la operacion de encriptacion"
+
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <remarks></remarks>
+        Public Sub New()
+            MyBase.New(MENSAJE)
+        End Sub
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <param name="message">Mensaje asociada</param>
+        ''' <remarks></remarks>
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <param name="innerException">Excepcion interna</param>
+        ''' <remarks></remarks>
+        Public Sub New(ByVal innerException As Exception)
+            MyBase.New(MENSAJE, innerException)
+        End Sub
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <param name="message">Mensaje de la excepcion</param>
+        ''' <param name="innerException">Excepcion interna</param>
+        ''' <remarks></remarks>
+        Public Sub New(ByVal message As String, ByVal innerException As Exception)
+            MyBase.New(message, innerException)
+        End Sub
+
+    End Class
+
+
+    ''' <summary>
+    ''' Excepcion en caso de que la firma falle
+    ''' </summary>
+    ''' <remarks></remarks>
+    <Serializable()> _
+    <CLSCompliant(True)> _
+    Public Class CriptografiaAsimetricaFirmarException
+        Inherits CriptografiaAsimetricaException
+
+
+        ''' <summary>
+        ''' Mensaje de la excepcion
+        ''' </summary>
+        ''' <remarks></remarks>
+        Private Const MENSAJE As String = "Error en la operacion de firma"
+
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <remarks></remarks>
+        Public Sub New()
+            MyBase.New(MENSAJE)
+        End Sub
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <param name="message">Mensaje asociada</param>
+        ''' <remarks></remarks>
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <param name="innerException">Excepcion interna</param>
+        ''' <remarks></remarks>
+        Public Sub New(ByVal innerException As Exception)
+            MyBase.New(MENSAJE, innerException)
+        End Sub
+
+        ''' <summary>
+        ''' Crea una excepcion
+        ''' </summary>
+        ''' <param name="message">Mensaje de la excepcion</param>
+        ''' <param name="innerException">Excepcion interna</param>
+        ''' <remarks></remarks>
+        Public Sub New(ByVal message As String, ByVal innerException As Exception)
+            MyBase.New(message, innerException)
+        End Sub
+
+    End Class
+
+
+    ''' <summary>
+    ''' Excepcion en caso de que la verificacion de la firma falle
+    ''' </summary>
+    ''' <remarks></remarks>
+    <Serializable()> _
+    <CLSCompliant(True)> _
+    Public Class CriptografiaAsimetricaVerificacionFirmaException
+        Inherits CriptografiaAsimetricaException
+
+
+        ''' <summary>
+        ''' Mensaje de la excepcion
+        ''' </summary>
+        ''' <remarks></remarks>
+        Private Const MENSAJE As String = "Error en la operacion de verificacion de firma"
 
 
         ''' <summary>
