@@ -535,7 +535,7 @@ Public Class Funciones
     ''' <param name="pbolShellSistema">Shell que se utilizará.</param>
     ''' *****************************************************************************
     Public Shared Sub EjecutarFichero(ByVal pstrFichero As String, ByVal pstrParametros As String, ByVal penuVentana As ProcessWindowStyle, ByVal pbolShellSistema As Boolean)
-        EjecutarFichero(pstrFichero, pstrParametros, penuVentana, False, Nothing)
+        EjecutarFichero(pstrFichero, pstrParametros, penuVentana, pbolShellSistema, Nothing)
     End Sub
 
     ''' *****************************************************************************
@@ -548,8 +548,8 @@ Public Class Funciones
     ''' *****************************************************************************
     Public Shared Sub EjecutarFichero(ByVal pstrFichero As String, ByVal pstrParametros As String, ByVal penuVentana As ProcessWindowStyle, ByVal pbolShellSistema As Boolean, ByRef pstrResultado As String)
         ' Passing String.Empty in pstrResultado captures standard output and waits for exit, while
-        ' Nothing starts the process without waiting. Standard output is always redirected, so
-        ' Start throws InvalidOperationException when pbolShellSistema is True.
+        ' Nothing starts the process without waiting. Standard output is redirected only when the
+        ' result is asked for, so nothing blocks on an output pipe that nobody reads.
         Dim objProceso As Process = Nothing
 
         Try
@@ -559,7 +559,7 @@ Public Class Funciones
                 .Arguments = pstrParametros
                 .WindowStyle = penuVentana
                 .UseShellExecute = pbolShellSistema
-                .RedirectStandardOutput = True
+                .RedirectStandardOutput = pstrResultado IsNot Nothing
             End With
 
             With objProceso

@@ -81,6 +81,10 @@ Public NotInheritable Class TrazaLog
     ''' </summary>
     Private Shared mstrNombreFicheroU As String
     Private Shared mobjThreadLogs As Thread
+    ''' <summary>
+    ''' True while Backup runs, so an entry that Backup itself writes does not start another one.
+    ''' </summary>
+    Private Shared mbolEnBackup As Boolean
 #End Region
 
 #Region "Constructores"
@@ -241,7 +245,7 @@ Public NotInheritable Class TrazaLog
                 ' Rotation runs inside the lock, so nothing is appended mid-move. The next call
                 ' recreates the file through FileMode.Append. A limit of 0 or less disables
                 ' rotation.
-                If (mlonLongitudBackup > 0 AndAlso mlonLongitudBackup < largo) Then Backup()
+                If (mlonLongitudBackup > 0 AndAlso mlonLongitudBackup < largo AndAlso Not mbolEnBackup) Then Backup()
             End SyncLock
         Catch ex As Exception
         End Try
@@ -252,8 +256,9 @@ Public NotInheritable Class TrazaLog
     Private Shared Sub Backup()
         ' Moves the current log to the backup folder: "App.txt" becomes "App yyyy-MM-dd
         ' HH-mm-ss.txt". The space before the date is what the " *.txt" pattern in BorradoLogs
-        ' matches.
+        ' matches. A second rotation within the same second adds "_1", "_2"... so both copies stay.
         Try
+            mbolEnBackup = True
             If (Not mstrPathBackup.Equals(String.Empty)) Then
                 Try
                     If (Not Directory.Exists(mstrPathBackup)) Then
@@ -264,12 +269,20 @@ Public NotInheritable Class TrazaLog
                 Finally
                 End Try
             End If
-            Dim nombreFichero As String = Path.Combine(mstrPathBackup, Path.GetFileNameWithoutExtension(mstrNombreFichero) + DateTime.Now.ToString(" yyyy-MM-dd HH-mm-ss") + ".txt")
+            Dim nombreBase As String = Path.Combine(mstrPathBackup, Path.GetFileNameWithoutExtension(mstrNombreFichero) + DateTime.Now.ToString(" yyyy-MM-dd HH-mm-ss"))
+            Dim nombreFichero As String = nombreBase + ".txt"
+            Dim copia As Integer = 0
+            While File.Exists(nombreFichero)
+                copia += 1
+                nombreFichero = nombreBase + "_" + copia.ToString() + ".txt"
+            End While
             File.Move(mstrNombreFichero, nombreFichero)
         Catch ex As Exception
             ' Log is called while the lock is still held. SyncLock is reentrant on the same
-            ' thread, so this does not block.
+            ' thread, so this does not block, and mbolEnBackup keeps it from rotating again.
             Log(ex.Message)
+        Finally
+            mbolEnBackup = False
         End Try
 
     End Sub
@@ -291,7 +304,7 @@ Public NotInheritable Class TrazaLog
                         ' Full paths are compared as strings. This orders by date because the
                         ' yyyy-MM-dd stamp sorts lexically. With 15 days of retention, a copy from
                         ' 16 days ago sorts before the cutoff and is deleted.
-                        If (CType(str, String) < CType(mstrPathBackup + "\" + mstrNombreFicheroU + dtlbusqueda.ToString(" yyyy-MM-dd 00-00-00") + ".txt", String)) Then
+                        If (CType(str, String) < CType(Path.Combine(mstrPathBackup, mstrNombreFicheroU + dtlbusqueda.ToString(" yyyy-MM-dd 00-00-00") + ".txt"), String)) Then
                             Log("Fichero Log borrado: " + str.ToString())
                             File.Delete(str)
                             Thread.Sleep(TimeSpan.FromSeconds(2))

@@ -303,10 +303,8 @@ Namespace Log
         End Sub
 
         Public Overrides Sub Write(ByVal message As String, ByVal Category As String)
-            CompruebaRotado()
-
-            mlngTamanioActual += message.Length
-
+            ' The base class writes "Category: message" through Write(message), which checks the
+            ' rotation and counts it once.
             MyBase.Write(message, Category)
 
             AutoFlush()
@@ -323,10 +321,7 @@ Namespace Log
         End Sub
 
         Public Overrides Sub WriteLine(ByVal message As String, ByVal Category As String)
-            CompruebaRotado()
-
-            mlngTamanioActual += message.Length + 1
-
+            ' Counted once, by WriteLine(message), which the base class calls.
             MyBase.WriteLine(message, Category)
 
             AutoFlush()

@@ -91,15 +91,15 @@ Public Class SendMail
         If Not (mobjServidorSmtp Is Nothing) Then
             Using objmailMessage As New MailMessage(New MailAddress(mstrFrom, mstrFromName), _
                                                New MailAddress(pstrTo, ""))
-                ' Three seconds for plain messages. When there are attachments, -1 removes the
-                ' limit.
+                ' Three seconds for plain messages. When there are attachments, the longest wait
+                ' SmtpClient accepts (it refuses negative values).
                 mobjmailClient.Timeout = 3000
                 objmailMessage.Body = pstrBody
                 objmailMessage.IsBodyHtml = _
                     pbolBodyHTML
                 objmailMessage.Subject = pstrSubject
                 If Not (pcolAdjuntos Is Nothing) Then
-                    mobjmailClient.Timeout = -1
+                    mobjmailClient.Timeout = Integer.MaxValue
                     ' The message disposes its attachments at End Using, so the caller's
                     ' Attachment objects are disposed too.
                     For Each atc As Attachment In pcolAdjuntos

@@ -144,8 +144,9 @@ Namespace Xml
 
                 Dim unnaSchemaSet As New XmlSchemaSet
                 ' Add reads and compiles the schema now, so a missing or unreadable schema file
-                ' fails here before the XML file is opened.
-                unnaSchemaSet.Add("urn:bookstore-schema", pstrEsquemaXsd)  ' esquema de prueba urn:bookstore-schema
+                ' fails here before the XML file is opened. Nothing takes the schema's own
+                ' targetNamespace.
+                unnaSchemaSet.Add(Nothing, pstrEsquemaXsd)
 
                 objReaderConfiguracion = CrearCaracteristicasValidacion(unnaSchemaSet)
 

@@ -543,7 +543,7 @@ Namespace Seguridad.Criptografia
 
                                 'Realizo la firma de los datos
                                 arrEncriptado = DirectCast(objAsimetrico, RSACryptoServiceProvider).SignData(arrTextoEnBytes,
-                                                                                                             CryptoConfig.CreateFromName(menmAlgHash.ToString()))
+                                                                                                             CrearHash())
 
 
                             Case EAlgoritmoAsimetrico.DSA
@@ -647,7 +647,7 @@ Namespace Seguridad.Criptografia
 
                                     'Verifico datos
                                     blnRetorno = DirectCast(objAsimetrico, RSACryptoServiceProvider).VerifyData(arrTextoEnBytes,
-                                                                                                                CryptoConfig.CreateFromName(menmAlgHash.ToString()),
+                                                                                                                CrearHash(),
                                                                                                                 arrFirma)
 
 
