@@ -55,6 +55,21 @@ Public Module Ayudas
         Return ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None).AppSettings.Settings(pstrClave).Value
     End Function
 
+    ''' <summary>
+    ''' Cuando se abra (p. ej. con ShowDialog) un formulario cuyo tipo se llame así, ejecuta la acción sobre él.
+    ''' </summary>
+    Public Sub AlAbrirse(ByVal pstrTipo As String, ByVal pAccion As Action(Of Windows.Forms.Form))
+        Dim objTemporizador As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler objTemporizador.Tick, Sub()
+                                             Dim objForm = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().FirstOrDefault(Function(x) x.GetType().Name = pstrTipo AndAlso x.Visible)
+                                             If objForm IsNot Nothing Then
+                                                 objTemporizador.Stop()
+                                                 pAccion(objForm)
+                                             End If
+                                         End Sub
+        objTemporizador.Start()
+    End Sub
+
     Public Function CarpetaTemporal() As String
         Dim strCarpeta As String = Path.Combine(Path.GetTempPath(), "pruebas-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(strCarpeta)

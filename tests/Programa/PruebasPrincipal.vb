@@ -18,9 +18,9 @@ Public Class PruebasPrincipal
     ''' al final para los hilos del formulario y deja la configuración como estaba.
     ''' </summary>
     Private Sub ConPrincipal(ByVal pAccion As Action(Of frmPrincipal, SAIEnPuerto), ParamArray pstrClaves() As String)
-        Dim objClaves As New Dictionary(Of String, String)
+        Dim strFicheroConfig As String = Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.None).FilePath
+        Dim arrConfig As Byte() = File.ReadAllBytes(strFicheroConfig)
         For i As Integer = 0 To pstrClaves.Length - 1 Step 2
-            objClaves(pstrClaves(i)) = LeeConfiguracion(pstrClaves(i))
             Configura(pstrClaves(i), pstrClaves(i + 1))
         Next
         Using objSAI As New SAIEnPuerto()
@@ -40,9 +40,8 @@ Public Class PruebasPrincipal
                          End Try
                      End Sub)
         End Using
-        For Each objClave In objClaves
-            Configura(objClave.Key, objClave.Value)
-        Next
+        File.WriteAllBytes(strFicheroConfig, arrConfig)
+        Configuration.ConfigurationManager.RefreshSection("appSettings")
     End Sub
 
     <Fact>
@@ -157,6 +156,131 @@ Public Class PruebasPrincipal
                          Espera(Function() False, 3)
                      End Sub, "ApagadoFinAutonomia", pstrApagar)
         Assert.InRange(Apagados() - intAntes, pintApagados, pintApagados * 3)
+    End Sub
+
+    <Fact>
+    Public Sub Configuracion_AceptarGuardaLoCambiadoYElPrincipalLoRecarga()
+        ConPrincipal(Sub(f, sai)
+                         AlAbrirse("frmConfiguracion", Sub(d)
+                                                           Dim c = CType(d, frmConfiguracion)
+                                                           Assert.Equal("1", c.txtTiempoPooling.Text)
+                                                           Assert.Equal("MODBUS", c.cmbProtocolo.Text)
+                                                           Assert.Equal("HAT1101S", c.cmbTipoSai.Text)
+                                                           Assert.False(c.chkFinAutonomia.Checked)
+                                                           Assert.False(c.txtTiempoDesdeFalloEntrada.Enabled)
+                                                           c.txtTiempoPooling.Text = "7"
+                                                           c.chkFinAutonomia.Checked = True
+                                                           c.chkFalloEntrada.Checked = True
+                                                           c.txtTiempoDesdeFalloEntrada.Text = "45"
+                                                           c.OK_Button.PerformClick()
+                                                       End Sub)
+                         f.ConfiguraciónToolStripMenuItem1.PerformClick()
+                         Assert.Equal("7", LeeConfiguracion("TiempoMuestreo"))
+                         Assert.Equal("45", LeeConfiguracion("TiempoApagadoFalloEntrada"))
+                         Assert.Equal(7, f.intTiempoMuestreo)
+                         Assert.True(f.bApagadoFinAutonomia)
+                         Assert.True(f.bApagadoFalloEntrada)
+                         Assert.Equal(45, f.intTiempoApagadoFalloEntrada)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Configuracion_CancelarNoGuardaNada()
+        ConPrincipal(Sub(f, sai)
+                         Dim strFichero As String = Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.None).FilePath
+                         Dim strAntes As String = File.ReadAllText(strFichero)
+                         AlAbrirse("frmConfiguracion", Sub(d)
+                                                           Dim c = CType(d, frmConfiguracion)
+                                                           c.txtTiempoPooling.Text = "9"
+                                                           c.Cancel_Button.PerformClick()
+                                                       End Sub)
+                         f.ConfiguraciónToolStripMenuItem.PerformClick()
+                         Assert.Equal(strAntes, File.ReadAllText(strFichero))
+                         Assert.Equal(1, f.intTiempoMuestreo)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Configuracion_CajasDeTiempoFiltranTeclasYAvisanDeValoresNoValidos()
+        EnHiloUI(Sub()
+                     Using c As New frmConfiguracion
+                         c.Show()
+                         Dim objTecla = Function(t As Windows.Forms.TextBox, k As Char)
+                                            Dim e As New Windows.Forms.KeyPressEventArgs(k)
+                                            GetType(Windows.Forms.Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {e})
+                                            Return e.Handled
+                                        End Function
+                         For Each t In {c.txtTiempoPooling, c.txtTiempoDesdeFalloEntrada, c.txtTiempoDesdeBatBaja}
+                             Assert.True(objTecla(t, "a"c))
+                             Assert.False(objTecla(t, "5"c))
+                             Assert.False(objTecla(t, ChrW(8)))
+                         Next
+                         c.chkFalloEntrada.Checked = True
+                         c.chkBateriaBaja.Checked = True
+                         c.txtTiempoPooling.Text = ""
+                         c.txtTiempoDesdeFalloEntrada.Text = "0"
+                         c.txtTiempoDesdeBatBaja.Text = "30"
+                         c.ValidateChildren()
+                         Assert.Equal("Introduzca el valor", c.ErrorProvider1.GetError(c.txtTiempoPooling))
+                         Assert.Equal("Introduzca un valor mayor que cero", c.ErrorProvider1.GetError(c.txtTiempoDesdeFalloEntrada))
+                         Assert.Equal("", c.ErrorProvider1.GetError(c.txtTiempoDesdeBatBaja))
+                     End Using
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Configuracion_IniciarConWindowsEscribeYBorraLaClaveRun()
+        EnHiloUI(Sub()
+                     Using c As New frmConfiguracion
+                         c.Show()
+                         Dim leer = Function() Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run").GetValue("UPSDalritia")
+                         c.chkInicioAplicacion.Checked = True
+                         Assert.NotEmpty(CStr(leer()))
+                         c.chkInicioAplicacion.Checked = False
+                         Assert.Null(leer())
+                     End Using
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AcercaDe_SeAbreModalYSeCierra()
+        ConPrincipal(Sub(f, sai)
+                         Dim bolModal As Boolean
+                         AlAbrirse("frmAcercade", Sub(d)
+                                                      bolModal = d.Modal
+                                                      CType(d, frmAcercade).OK_Button.PerformClick()
+                                                  End Sub)
+                         f.AcerdaDeToolStripMenuItem.PerformClick()
+                         Assert.True(bolModal)
+                         AlAbrirse("frmAcercade", Sub(d) CType(d, frmAcercade).OK_Button.PerformClick())
+                         f.AcercadeStripMenuItem.PerformClick()
+                         Assert.Empty(Windows.Forms.Application.OpenForms.OfType(Of frmAcercade)())
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Bandeja_MinimizarOcultaYMostrarDevuelveLaVentana()
+        ConPrincipal(Sub(f, sai)
+                         f.ToolStripMenuItem3.PerformClick()
+                         Assert.False(f.Visible)
+                         Assert.True(f.NotifyIcon1.Visible)
+                         f.MostrarToolStripMenuItem.PerformClick()
+                         Assert.True(f.Visible)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Salir_ContestandoNoSigueEnMarcha()
+        ConPrincipal(Sub(f, sai)
+                         Dim strPregunta As String = Nothing
+                         AlAbrirse("MessageBoxForm", Sub(d)
+                                                         strPregunta = d.Text
+                                                         d.GetType().GetMethod("NoClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d, {d, EventArgs.Empty})
+                                                     End Sub)
+                         f.SalirToolStripMenuItem1.PerformClick()
+                         Assert.Equal("Hectrónica", strPregunta)
+                         Assert.False(f.IsDisposed)
+                     End Sub)
     End Sub
 
 End Class
