@@ -56,12 +56,12 @@ Public Module Ayudas
     End Function
 
     ''' <summary>
-    ''' Cuando se abra (p. ej. con ShowDialog) un formulario cuyo tipo se llame así, ejecuta la acción sobre él.
+    ''' Cuando se abra en este hilo (p. ej. con ShowDialog) un formulario cuyo tipo se llame así, ejecuta la acción sobre él.
     ''' </summary>
     Public Sub AlAbrirse(ByVal pstrTipo As String, ByVal pAccion As Action(Of Windows.Forms.Form))
         Dim objTemporizador As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler objTemporizador.Tick, Sub()
-                                             Dim objForm = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().FirstOrDefault(Function(x) x.GetType().Name = pstrTipo AndAlso x.Visible)
+                                             Dim objForm = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().FirstOrDefault(Function(x) x.GetType().Name = pstrTipo AndAlso x.Visible AndAlso Not x.InvokeRequired)
                                              If objForm IsNot Nothing Then
                                                  objTemporizador.Stop()
                                                  pAccion(objForm)
@@ -98,6 +98,7 @@ Public Class Socat
         Enlace = pstrEnlace
         Dim objInicio As New ProcessStartInfo("socat", """PTY,link=" & pstrEnlace & ",raw,echo=0"" """ & pstrOtroLado & """") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        File.Delete(pstrEnlace)
         Proceso = Process.Start(objInicio)
         If Not Espera(Function() File.Exists(pstrEnlace), 10) Then Throw New IOException("socat no creó " & pstrEnlace)
     End Sub

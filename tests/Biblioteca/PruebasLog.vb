@@ -80,12 +80,24 @@ Public Class PruebasLog
         Dim strAyer As String = Path.Combine(strCopias, "Prueba " & Date.Now.AddDays(-1).ToString("yyyy-MM-dd HH-mm-ss") & ".txt")
         File.WriteAllText(strAntigua, "")
         File.WriteAllText(strAyer, "")
-        Dim objClaves As New Dictionary(Of String, String) From {{"log.path", strCarpeta}, {"log.pathBackup", strCopias}, {"log.nivel", "2"}, {"log.longitudBackup", "300"}, {"log.almacenamiento", "15"}}
-        Dim objAntes As New Dictionary(Of String, String)
-        For Each objClave In objClaves
-            objAntes(objClave.Key) = LeeConfiguracion(objClave.Key)
-            Configura(objClave.Key, objClave.Value)
-        Next
+        ' TrazaLog lee ConfigurationManager.AppSettings: un dominio propio con su fichero de configuración
+        Dim strConfig As String = Path.Combine(strCarpeta, "log.config")
+        File.WriteAllText(strConfig, "<configuration><appSettings><add key=""log.path"" value=""" & strCarpeta & """/><add key=""log.pathBackup"" value=""" & strCopias &
+                          """/><add key=""log.nivel"" value=""2""/><add key=""log.longitudBackup"" value=""300""/><add key=""log.almacenamiento"" value=""15""/></appSettings></configuration>")
+        Dim objDominio As AppDomain = AppDomain.CreateDomain("log", Nothing, New AppDomainSetup With {.ApplicationBase = CarpetaPruebas, .ConfigurationFile = strConfig})
+        Try
+            objDominio.SetData("carpeta", strCarpeta)
+            objDominio.DoCallBack(AddressOf LogSimpleEnSuDominio)
+        Finally
+            AppDomain.Unload(objDominio)
+        End Try
+    End Sub
+
+    Private Shared Sub LogSimpleEnSuDominio()
+        Dim strCarpeta As String = CStr(AppDomain.CurrentDomain.GetData("carpeta"))
+        Dim strCopias As String = Path.Combine(strCarpeta, "copias")
+        Dim strAntigua As String = Directory.GetFiles(strCopias).Min()
+        Dim strAyer As String = Directory.GetFiles(strCopias).Max()
         Try
             TrazaLog.Inicializa("Prueba")
             Assert.True(Espera(Function() Not File.Exists(strAntigua), 10))
@@ -109,10 +121,6 @@ Public Class PruebasLog
             Next
         Finally
             TrazaLog.Finaliza()
-            For Each objClave In objAntes
-                Configura(objClave.Key, objClave.Value)
-            Next
-            TrazaLog.Inicializa("LogUPSDalritia")
         End Try
     End Sub
 

@@ -23,25 +23,28 @@ Public Class PruebasPrincipal
         For i As Integer = 0 To pstrClaves.Length - 1 Step 2
             Configura(pstrClaves(i), pstrClaves(i + 1))
         Next
-        Using objSAI As New SAIEnPuerto()
-            Configura("PuertoSerie", objSAI.Puerto)
-            EnHiloUI(Sub()
-                         Dim objForm As New frmPrincipal
-                         Try
-                             objForm.Show()
-                             pAccion(objForm, objSAI)
-                         Finally
-                             For Each strHilo As String In {"trd", "trdApagadoEnBateria", "trdApagadoBateriaBaja"}
-                                 Dim objHilo = CType(GetType(frmPrincipal).GetField(strHilo, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objForm), Threading.Thread)
-                                 If objHilo IsNot Nothing Then objHilo.Abort()
-                             Next
-                             objForm.NotifyIcon1.Visible = False
-                             objForm.Dispose()
-                         End Try
-                     End Sub)
-        End Using
-        File.WriteAllBytes(strFicheroConfig, arrConfig)
-        Configuration.ConfigurationManager.RefreshSection("appSettings")
+        Try
+            Using objSAI As New SAIEnPuerto()
+                Configura("PuertoSerie", objSAI.Puerto)
+                EnHiloUI(Sub()
+                             Dim objForm As New frmPrincipal
+                             Try
+                                 objForm.Show()
+                                 pAccion(objForm, objSAI)
+                             Finally
+                                 For Each strHilo As String In {"trd", "trdApagadoEnBateria", "trdApagadoBateriaBaja"}
+                                     Dim objHilo = CType(GetType(frmPrincipal).GetField(strHilo, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objForm), Threading.Thread)
+                                     If objHilo IsNot Nothing Then objHilo.Abort()
+                                 Next
+                                 objForm.NotifyIcon1.Visible = False
+                                 objForm.Dispose()
+                             End Try
+                         End Sub)
+            End Using
+        Finally
+            File.WriteAllBytes(strFicheroConfig, arrConfig)
+            Configuration.ConfigurationManager.RefreshSection("appSettings")
+        End Try
     End Sub
 
     <Fact>
@@ -93,7 +96,7 @@ Public Class PruebasPrincipal
                          Assert.True(Espera(Function() f.lbEstado.Text = "OK"))
                          sai.Registro(4, 88, 1)
                          Assert.True(Espera(Function() f.lbEstado.Text.StartsWith("ALARMA:Fallo en entrada de corriente")), f.lbEstado.Text)
-                         Assert.True(f.bTempFalloEntrada)
+                         Assert.True(Espera(Function() f.bTempFalloEntrada))
                          sai.Registro(4, 88, 0)
                          Assert.True(Espera(Function() f.lbEstado.Text.StartsWith("FIN ALARMA:Fallo en entrada de corriente")), f.lbEstado.Text)
                      End Sub, "ApagadoFalloEntrada", "False")
