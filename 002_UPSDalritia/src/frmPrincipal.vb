@@ -28,6 +28,8 @@ Public Class frmPrincipal
     Public bApagadoCancelado As Boolean = False
 
     Private Sub frmPrincipal_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Mono raises Load again each time ShowInTaskbar recreates the window: start only once.
+        If (trd IsNot Nothing) Then Exit Sub
         ' Muestreo runs on a background thread and writes label text and images directly. This
         ' setting turns off the exception Windows Forms would raise for that, so it must be set
         ' before the thread starts.

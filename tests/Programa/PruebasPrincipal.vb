@@ -14,6 +14,14 @@ Public Class PruebasPrincipal
     End Function
 
     ''' <summary>
+    ''' Veces que frmPrincipal_Load ha arrancado la aplicación, según su log (en ASCII).
+    ''' </summary>
+    Private Function Inicios() As Integer
+        Dim strLog As String = Path.Combine(CarpetaPruebas, "Logs", "LogUPSDalritia.txt")
+        Return If(File.Exists(strLog), File.ReadAllLines(strLog).Count(Function(l) l.EndsWith("Inicializa aplicaci?n")), 0)
+    End Function
+
+    ''' <summary>
     ''' Arranca frmPrincipal (Load: configuración, log y muestreo) contra el SAI y ejecuta la prueba;
     ''' al final para los hilos del formulario y deja la configuración como estaba.
     ''' </summary>
@@ -263,12 +271,15 @@ Public Class PruebasPrincipal
 
     <Fact>
     Public Sub Bandeja_MinimizarOcultaYMostrarDevuelveLaVentana()
+        Dim intAntes As Integer = Inicios()
         ConPrincipal(Sub(f, sai)
                          f.ToolStripMenuItem3.PerformClick()
                          Assert.False(f.Visible)
                          Assert.True(f.NotifyIcon1.Visible)
                          f.MostrarToolStripMenuItem.PerformClick()
                          Assert.True(f.Visible)
+                         ' Mono vuelve a lanzar Load al recrear la ventana: no debe haber otro muestreo
+                         Assert.Equal(intAntes + 1, Inicios())
                      End Sub)
     End Sub
 
