@@ -120,6 +120,8 @@ Public Class Socat
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Proceso.HasExited Then Proceso.Kill()
         Proceso.WaitForExit(5000)
+        ' Kill no deja a socat borrar su enlace
+        File.Delete(Enlace)
     End Sub
 
 End Class

@@ -1101,9 +1101,8 @@ Public NotInheritable Class ConversorHelper
         Dim strItem As String
 
         Try
-            ' Input with no comma, even a single valid number such as "4", returns Nothing rather
-            ' than a one-item list.
-            If Not String.IsNullOrEmpty(pstrListaInt) AndAlso pstrListaInt.IndexOf(","c) >= 0 Then
+            ' A single number such as "4", as ListIntToString writes a one-item list, gives [4].
+            If Not String.IsNullOrEmpty(pstrListaInt) Then
                 strListaInt = pstrListaInt.Split(","c)
                 colEnteros = New List(Of Integer)
                 For Each strItem In strListaInt
@@ -1131,14 +1130,14 @@ Public NotInheritable Class ConversorHelper
 
         If pobjOrigenDatos IsNot Nothing Then
             Try
-                ' Types are compared exactly, so a class derived from DataTable or DataSet does
-                ' not match any branch. Every exception in these checks is swallowed, so the
-                ' method returns Nothing for it.
-                If pobjOrigenDatos.GetType.Equals(GetType(DataView)) Then
+                ' A typed table or data set, derived from DataTable or DataSet, matches its base
+                ' class. Every exception in these checks is swallowed, so the method returns
+                ' Nothing for it.
+                If TypeOf pobjOrigenDatos Is DataView Then
                     objDataView = CType(pobjOrigenDatos, DataView)
-                ElseIf pobjOrigenDatos.GetType.Equals(GetType(DataTable)) Then
+                ElseIf TypeOf pobjOrigenDatos Is DataTable Then
                     objDataView = CType(pobjOrigenDatos, DataTable).DefaultView
-                ElseIf pobjOrigenDatos.GetType.Equals(GetType(DataSet)) Then
+                ElseIf TypeOf pobjOrigenDatos Is DataSet Then
                     ' Nos llevamos la primera tabla del dataset, si es que hay tabla
                     objDataView = CType(pobjOrigenDatos, DataSet).Tables(0).DefaultView
                 ElseIf pobjOrigenDatos.GetType.GetGenericTypeDefinition.Equals(GetType(List(Of ))) Then
@@ -1251,10 +1250,10 @@ Public NotInheritable Class ConversorHelper
         Try
             If Not String.IsNullOrEmpty(pstrValor) Then
                 ' dd/MM/yyyy
-                Dim strFormatoFecha As String = "(0[1-9]|[12][0-9]|3[01])[- /.](0[1-9]|1[012])[- /.](19|20)\d\d"
+                Dim strFormatoFecha As String = "^(0[1-9]|[12][0-9]|3[01])[- /.](0[1-9]|1[012])[- /.](19|20)\d\d$"
                 Dim regCadena As New Regex(strFormatoFecha)
-                ' The pattern is not anchored, so a date anywhere inside longer text matches, e.g.
-                ' "ref 31/12/2020 x" gives True. Day and month are checked only by range, so
+                ' The pattern is anchored, so a date inside longer text, e.g. "ref 31/12/2020 x",
+                ' gives False. Day and month are checked only by range, so
                 ' "31/02/2020" also gives True. Years must fall between 1900 and 2099, and each
                 ' separator may be any of "-", " ", "/" or ".", independently.
                 bolRet = regCadena.IsMatch(pstrValor.Trim)

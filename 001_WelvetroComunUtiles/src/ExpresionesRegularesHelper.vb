@@ -31,7 +31,7 @@ Public NotInheritable Class ExpresionesRegularesHelper
         Dim bolValida As Boolean = False
 
         If Not String.IsNullOrEmpty(pstrEmail) Then
-            Dim objRegEx As Regex = New Regex("^[A-Za-z0-9._%+-]+@[A-Za-z0-9.-]+\.[A-Za-z]{2,4}$")
+            Dim objRegEx As Regex = New Regex("^[A-Za-z0-9._%+-]+@[A-Za-z0-9.-]+\.[A-Za-z]{2,}$")
             bolValida = objRegEx.IsMatch(pstrEmail)
         End If
 
@@ -65,8 +65,8 @@ Public NotInheritable Class ExpresionesRegularesHelper
         Dim bolValida As Boolean = False
 
         If Not String.IsNullOrEmpty(pstrCodigoPostal) Then
-            ' Exactly five characters from the same set, so "28-01" passes as well as "28001".
-            Dim objRegEx As Regex = New Regex("^[0-9\-()]{5,5}$")
+            ' Exactly five digits, such as "28001".
+            Dim objRegEx As Regex = New Regex("^[0-9]{5,5}$")
             bolValida = objRegEx.IsMatch(pstrCodigoPostal)
         End If
 
@@ -103,10 +103,10 @@ Public NotInheritable Class ExpresionesRegularesHelper
         Dim bolValida As Boolean = False
 
         If Not String.IsNullOrEmpty(pstrFecha) Then
-            ' The pattern is not anchored and checks only the shape, so "99/99/9999" and "on
-            ' 01/02/2020" both match.
-            Dim objRegEx As Regex = New Regex(("[0-9]{2}/[0-9]{2}/[0-9]{4}"))
-            bolValida = objRegEx.IsMatch(pstrFecha)
+            ' The whole text must be dd/MM/yyyy and a real date, so "99/99/9999" and "on
+            ' 01/02/2020" both fail.
+            Dim objRegEx As Regex = New Regex(("^[0-9]{2}/[0-9]{2}/[0-9]{4}$"))
+            bolValida = objRegEx.IsMatch(pstrFecha) AndAlso Date.TryParseExact(pstrFecha, "dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Nothing)
         End If
 
         Return bolValida
@@ -201,14 +201,14 @@ Public NotInheritable Class ExpresionesRegularesHelper
 
                 'Halla el dígito de control
                 intSuma = 10 - (intSuma Mod 10)
-                ' The control value is 10 - (sum Mod 10), so a sum of 23 expects "7". A sum ending
-                ' in 0 gives 10, which accepts "J" or "0". For any other sum only the digit
-                ' character is accepted.
+                ' The control value is 10 - (sum Mod 10), so a sum of 23 expects "7" or its letter
+                ' "G". A sum ending in 0 gives 10, which accepts "J" or "0". Letters run "JABCDEFGHI"
+                ' for the values 0 to 9.
                 If intSuma = 10 Then
                     If strDigitoControl = "J" OrElse strDigitoControl = "0" Then
                         ValidarCif = True
                     End If
-                ElseIf strDigitoControl = intSuma.ToString(Globalization.CultureInfo.InvariantCulture) Then
+                ElseIf strDigitoControl = intSuma.ToString(Globalization.CultureInfo.InvariantCulture) OrElse strDigitoControl = "JABCDEFGHI".Substring(intSuma, 1) Then
                     ValidarCif = True
                 End If
 
@@ -258,12 +258,14 @@ Public NotInheritable Class ExpresionesRegularesHelper
 
         oRegexNumero = New Regex(("[0-9]{8}[A-Za-z]"))
 
-        ' Uppercasing first lets a lowercase "x" prefix be removed. Only "X" is removed; "Y" and
-        ' "Z" stay in the text.
+        ' Uppercasing first lets a lowercase "x" prefix be removed. "X" is removed; "Y" and "Z"
+        ' stand for the digits 1 and 2.
         pstrNif = pstrNif.ToUpper(Globalization.CultureInfo.CurrentCulture)
 
         If (pstrNif.Substring(0, 1) = "X") Then
             pstrNif = pstrNif.Substring(1)
+        ElseIf (pstrNif.Substring(0, 1) = "Y" OrElse pstrNif.Substring(0, 1) = "Z") Then
+            pstrNif = If(pstrNif.Substring(0, 1) = "Y", "1", "2") & pstrNif.Substring(1)
         End If
 
         ' Once the prefix is removed, an 8-character value gets a leading zero, so "X1234567L"

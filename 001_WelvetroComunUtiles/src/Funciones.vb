@@ -549,7 +549,8 @@ Public Class Funciones
     Public Shared Sub EjecutarFichero(ByVal pstrFichero As String, ByVal pstrParametros As String, ByVal penuVentana As ProcessWindowStyle, ByVal pbolShellSistema As Boolean, ByRef pstrResultado As String)
         ' Passing String.Empty in pstrResultado captures standard output and waits for exit, while
         ' Nothing starts the process without waiting. Standard output is redirected only when the
-        ' result is asked for, so nothing blocks on an output pipe that nobody reads.
+        ' result is asked for, so nothing blocks on an output pipe that nobody reads. The system
+        ' shell cannot redirect it: with pbolShellSistema the result stays as passed in.
         Dim objProceso As Process = Nothing
 
         Try
@@ -559,7 +560,7 @@ Public Class Funciones
                 .Arguments = pstrParametros
                 .WindowStyle = penuVentana
                 .UseShellExecute = pbolShellSistema
-                .RedirectStandardOutput = pstrResultado IsNot Nothing
+                .RedirectStandardOutput = pstrResultado IsNot Nothing AndAlso Not pbolShellSistema
             End With
 
             With objProceso
@@ -568,7 +569,7 @@ Public Class Funciones
                 If Not pstrResultado Is Nothing Then
                     ' Output is read to the end before WaitForExit. Waiting first could block once
                     ' the child fills the output pipe.
-                    pstrResultado = .StandardOutput.ReadToEnd.ToString
+                    If Not pbolShellSistema Then pstrResultado = .StandardOutput.ReadToEnd.ToString
                     .WaitForExit()
                 End If
             End With
@@ -576,7 +577,7 @@ Public Class Funciones
         Catch ex As Exception
             Throw
         Finally
-            If Not pstrResultado Is Nothing Then
+            If Not objProceso Is Nothing Then
                 objProceso.Dispose()
             End If
         End Try

@@ -153,10 +153,11 @@ Public NotInheritable Class TrazaLog
                     mstrPathBackup = mstrPath
                 End Try
             End If
-            ' Each call starts another cleanup thread. The thread is a foreground thread and loops
-            ' forever, so Finaliza must stop it before the process can exit.
+            ' Each call starts another cleanup thread. It loops forever, so it is a background
+            ' thread: the process can exit even if Finaliza does not stop it.
             If (mintAlmacenamiento > 0) Then
                 mobjThreadLogs = New Thread(AddressOf BorradoLogs)
+                mobjThreadLogs.IsBackground = True
                 mobjThreadLogs.Start()
             End If
         Catch ex As Exception
@@ -233,15 +234,15 @@ Public NotInheritable Class TrazaLog
             ' Locks on the file-name string so writers are serialized. Before Inicializa the name
             ' is Nothing, so SyncLock throws and the catch drops the entry.
             SyncLock mstrNombreFichero 'Para que solo acceda un thread a la vez
-                Dim fs As New FileStream(mstrNombreFichero, FileMode.Append)
-                ' ASCII encoding turns non-ASCII characters into '?'. The timestamp uses the
-                ' current culture's format, followed by milliseconds padded to three digits (45 ms
-                ' → "045").
-                Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes((DateTime.Now.ToString() + ":" + (DateTime.Now.Millisecond.ToString("000")) + " " + pstrLog + Environment.NewLine))
-                fs.Write(buffer, 0, buffer.Length)
-                ' The length is read after writing, so the size check includes this entry.
-                largo = fs.Length
-                fs.Close()
+                Using fs As New FileStream(mstrNombreFichero, FileMode.Append)
+                    ' ASCII encoding turns non-ASCII characters into '?'. The timestamp uses the
+                    ' current culture's format, followed by milliseconds padded to three digits
+                    ' (45 ms → "045").
+                    Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes((DateTime.Now.ToString() + ":" + (DateTime.Now.Millisecond.ToString("000")) + " " + pstrLog + Environment.NewLine))
+                    fs.Write(buffer, 0, buffer.Length)
+                    ' The length is read after writing, so the size check includes this entry.
+                    largo = fs.Length
+                End Using
                 ' Rotation runs inside the lock, so nothing is appended mid-move. The next call
                 ' recreates the file through FileMode.Append. A limit of 0 or less disables
                 ' rotation.

@@ -7,13 +7,16 @@ Imports Welvetro.Comun.Utiles
 ''' </summary>
 Public Class frmConfiguracion
     ''' <summary>
-    ''' Set to True only after a save attempt from Aceptar; Cancelar leaves it False.
+    ''' Set to True only after Aceptar saved the settings; Cancelar leaves it False.
     ''' </summary>
     Public bAceptar As Boolean = False
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
-        ' Saving runs before DialogResult is set. GuardarConfiguracion logs and swallows its own
-        ' exceptions, so the dialog still closes with OK even when the save failed.
-        GuardarConfiguracion()
+        ' Saving runs before DialogResult is set. GuardarConfiguracion logs its own exceptions; a
+        ' failed save says so and leaves the dialog open, so Cancelar is still there.
+        If (GuardarConfiguracion() = False) Then
+            MsgBox("No se ha podido guardar la configuración", MsgBoxStyle.Exclamation, "Hectrónica")
+            Exit Sub
+        End If
 
         bAceptar = True
         'La salida e inicio de la aplicación
@@ -30,10 +33,10 @@ Public Class frmConfiguracion
     ''' <summary>
     ''' Writes only into keys that already exist. Settings(key) returns Nothing for a missing key,
     ''' so the .Value assignment throws and is logged. Because Save comes last, none of the earlier
-    ''' changes in that call are kept. Save(Modified) writes only changed entries, and
-    ''' RefreshSection makes this process read the new values.
+    ''' changes in that call are kept, and False is returned. Save(Modified) writes only changed
+    ''' entries, and RefreshSection makes this process read the new values.
     ''' </summary>
-    Private Sub GuardarConfiguracion()
+    Private Function GuardarConfiguracion() As Boolean
 
         Dim config As Configuration = Nothing
 
@@ -76,17 +79,17 @@ Public Class frmConfiguracion
 
             ' Force a reload of a changed section.
             ConfigurationManager.RefreshSection("appSettings")
-
+            Return True
 
         Catch ex As Exception
-            ' The caller gets no failure signal; the error only reaches the log.
             TrazaLog.Error(ex)
+            Return False
         Finally
             config = Nothing
 
         End Try
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' The combos are filled before their Text is set. Setting Text selects a matching item, so a
@@ -293,13 +296,13 @@ Public Class frmConfiguracion
         Dim sAppName As String = Application.ProductName.ToString()
         Dim sResult As String = ""
         Try
-            Dim Clave As Microsoft.Win32.RegistryKey
-            Clave = Microsoft.Win32.Registry.CurrentUser.CreateSubKey _
+            ' Using closes the key on every path, the Return included.
+            Using Clave As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey _
             ("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", _
              Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
             With Clave
                 .OpenSubKey _
-                ("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
+                ("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)?.Close()
                 Select Case bCrear
                     Case False
                         ' The "" default handles a missing value, where DeleteValue would throw.
@@ -316,6 +319,7 @@ Public Class frmConfiguracion
                         Return "Ok .. clave añadida"
                 End Select
             End With
+            End Using
 
         Catch ex As Exception
 

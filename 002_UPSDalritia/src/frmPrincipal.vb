@@ -22,6 +22,7 @@ Public Class frmPrincipal
     Public bTempFinAutonomia As Boolean = False
     Public bTempFalloEntrada As Boolean = False
     Public intContador As Integer
+    Public intContadorBateriaBaja As Integer
     Private trd As Threading.Thread
     Private trdApagadoBateriaBaja As Threading.Thread
     Private trdApagadoEnBateria As Threading.Thread
@@ -30,10 +31,6 @@ Public Class frmPrincipal
     Private Sub frmPrincipal_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Mono raises Load again each time ShowInTaskbar recreates the window: start only once.
         If (trd IsNot Nothing) Then Exit Sub
-        ' Muestreo runs on a background thread and writes label text and images directly. This
-        ' setting turns off the exception Windows Forms would raise for that, so it must be set
-        ' before the thread starts.
-        System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
         ' The settings and the log must be ready before the sampling thread starts, because
         ' Muestreo reads strPuertoSerie and intTiempoMuestreo and logs on its first pass.
         InicializaVariables()
@@ -68,9 +65,9 @@ Public Class frmPrincipal
         System.Diagnostics.Process.Start("shutdown.exe", " -s -t 0 -f")
     End Sub
     ''' <summary>
-    ''' Endless sampling loop. Each pass opens the port, reads two blocks, updates the screen,
-    ''' closes the port and sleeps intTiempoMuestreo seconds. An exception skips the Sleep, so the
-    ''' next attempt follows at once.
+    ''' Endless sampling loop. Each pass opens the port, reads two blocks, updates the screen
+    ''' on the form's thread (Invoke), closes the port and sleeps intTiempoMuestreo seconds. An
+    ''' exception skips the Sleep, so the next attempt follows at once.
     ''' </summary>
     Private Sub Muestreo()
         Dim m As New modbusASCII
@@ -84,32 +81,34 @@ Public Class frmPrincipal
                     TrazaLog.Debug(m.modbusStatus)
                 End If
 
-                lblEstadoComunicación.Text = m.modbusStatus
+                Me.Invoke(Sub() lblEstadoComunicación.Text = m.modbusStatus)
 
                 'Envio la primera trama para medidas instantáneas
                 Dim strMsgError As String = ""
                 If (m.SendFc3(1, 3, 1, 80, res, strMsgError) = False) Then
                     TrazaLog.Debug(m.modbusStatus)
-                    lblEstadoComunicación.Text = m.modbusStatus
+                    Me.Invoke(Sub() lblEstadoComunicación.Text = m.modbusStatus)
                 Else
                     mMedidas.Actualiza(res)
+                    Me.Invoke(Sub()
 
-                    ' Raw values are in tenths, and frequency in hundredths. For example, 2301
-                    ' shows as 230.1V and 5000 as 50Hz. ToString uses the current culture's
-                    ' decimal separator.
-                    lblBypassVoltPH_A.Text = (mMedidas.BypassVoltPh_A * 0.1).ToString & "V"
-                    lblBypassVoltPH_B.Text = (mMedidas.BypassVoltPh_B * 0.1).ToString & "V"
-                    lblBypassVoltPH_C.Text = (mMedidas.BypassVoltPh_C * 0.1).ToString & "V"
+                        ' Raw values are in tenths, and frequency in hundredths. For example, 2301
+                        ' shows as 230.1V and 5000 as 50Hz. ToString uses the current culture's
+                        ' decimal separator.
+                        lblBypassVoltPH_A.Text = (mMedidas.BypassVoltPh_A * 0.1).ToString & "V"
+                        lblBypassVoltPH_B.Text = (mMedidas.BypassVoltPh_B * 0.1).ToString & "V"
+                        lblBypassVoltPH_C.Text = (mMedidas.BypassVoltPh_C * 0.1).ToString & "V"
 
-                    lblLoadPercentPh_A.Text = (mMedidas.LoadPercentPh_A * 0.1).ToString & "%"
+                        lblLoadPercentPh_A.Text = (mMedidas.LoadPercentPh_A * 0.1).ToString & "%"
 
-                    lblOutputFrequencyPh_A.Text = (mMedidas.OutputFrecuencyPh_A * 0.01).ToString & "Hz"
-                    lblOutputVoltPh_A.Text = (mMedidas.OutputVoltPh_A * 0.1).ToString & "V"
+                        lblOutputFrequencyPh_A.Text = (mMedidas.OutputFrecuencyPh_A * 0.01).ToString & "Hz"
+                        lblOutputVoltPh_A.Text = (mMedidas.OutputVoltPh_A * 0.1).ToString & "V"
 
-                    lblBatteryVoltPositive.Text = (mMedidas.BatteryVoltPositive * 0.1).ToString & "V"
-                    lblBatteryCapacity.Text = (mMedidas.BatteryCapacity * 0.1).ToString & "%"
+                        lblBatteryVoltPositive.Text = (mMedidas.BatteryVoltPositive * 0.1).ToString & "V"
+                        lblBatteryCapacity.Text = (mMedidas.BatteryCapacity * 0.1).ToString & "%"
 
 
+                              End Sub)
                 End If
 
 
@@ -117,152 +116,154 @@ Public Class frmPrincipal
                 strMsgError = ""
                 If (m.SendFc3(1, 4, 81, 80, res, strMsgError) = False) Then
                     TrazaLog.Debug(m.modbusStatus)
-                    lblEstadoComunicación.Text = m.modbusStatus
+                    Me.Invoke(Sub() lblEstadoComunicación.Text = m.modbusStatus)
                 Else
                     mEstado.Actualiza(res)
+                    Me.Invoke(Sub()
 
-                    'Compruebo si hay suministro
-                    If (mEstado.LoadOnSource = 2) Then
-                        Me.picFondo.Image = My.Resources.FondoBypass
-                        lbEstado.Text = "El SAI está en bypass"
-                        NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "El SAI está en bypass", ToolTipIcon.Warning)
-                        TrazaLog.Debug("El SAI está en bypass")
+                        'Compruebo si hay suministro
+                        If (mEstado.LoadOnSource = 2) Then
+                            Me.picFondo.Image = My.Resources.FondoBypass
+                            lbEstado.Text = "El SAI está en bypass"
+                            NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "El SAI está en bypass", ToolTipIcon.Warning)
+                            TrazaLog.Debug("El SAI está en bypass")
 
-                    ElseIf (mEstado.LoadOnSource = 1) Then
-                        ' While the input-fail alarm is latched, the normal image and text are not
-                        ' restored, so the battery warning stays on screen.
-                        If (bTempFalloEntrada = False) Then
-                            Me.picFondo.Image = My.Resources.FondoNormal
-                            lbEstado.Text = "OK"
+                        ElseIf (mEstado.LoadOnSource = 1) Then
+                            ' While the input-fail alarm is latched, the normal image and text are not
+                            ' restored, so the battery warning stays on screen.
+                            If (bTempFalloEntrada = False) Then
+                                Me.picFondo.Image = My.Resources.FondoNormal
+                                lbEstado.Text = "OK"
+                            End If
+                        ElseIf (mEstado.LoadOnSource = 0) Then
+                            Me.picFondo.Image = My.Resources.FondoSinCarga
+                            lbEstado.Text = "APAGADO O SIN CARGA"
                         End If
-                    ElseIf (mEstado.LoadOnSource = 0) Then
-                        Me.picFondo.Image = My.Resources.FondoSinCarga
-                        lbEstado.Text = "APAGADO O SIN CARGA"
-                    End If
 
-                    'Compruebo si hay fallo de entrada
-                    If (mEstado.InputFail = 1) Then
-                        ' bTempFalloEntrada latches the alarm. The balloon, the log entry and the
-                        ' shutdown thread happen only on the first pass with InputFail = 1. The
-                        ' latch is set further down, after the countdown step.
-                        If (bTempFalloEntrada = False) Then
-                            Me.picFondo.Image = My.Resources.FondoBateria
-                            lbEstado.Text = "ALARMA:Fallo en entrada de corriente, el saí está en batería"
-                            NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "ALARMA:Fallo en entrada de corriente, el saí está en batería", ToolTipIcon.Warning)
-                            TrazaLog.Debug("ALARMA:Fallo en entrada de corriente, el saí está en batería")
-                            'Compruebo si el usuario ha decidido que realice un apagado por fallo de entrada
+                        'Compruebo si hay fallo de entrada
+                        If (mEstado.InputFail = 1) Then
+                            ' bTempFalloEntrada latches the alarm. The balloon, the log entry and the
+                            ' shutdown thread happen only on the first pass with InputFail = 1. The
+                            ' latch is set further down, after the countdown step.
+                            If (bTempFalloEntrada = False) Then
+                                Me.picFondo.Image = My.Resources.FondoBateria
+                                lbEstado.Text = "ALARMA:Fallo en entrada de corriente, el saí está en batería"
+                                NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "ALARMA:Fallo en entrada de corriente, el saí está en batería", ToolTipIcon.Warning)
+                                TrazaLog.Debug("ALARMA:Fallo en entrada de corriente, el saí está en batería")
+                                'Compruebo si el usuario ha decidido que realice un apagado por fallo de entrada
+                                If (bApagadoFalloEntrada = True) Then
+                                    NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intTiempoApagadoFalloEntrada.ToString, ToolTipIcon.Warning)
+                                    lbEstado.Text = "FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intTiempoApagadoFalloEntrada.ToString
+                                    TrazaLog.Debug("FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intTiempoApagadoFalloEntrada.ToString)
+                                    trdApagadoEnBateria = New Threading.Thread(AddressOf ApagadoEnBateria)
+                                    trdApagadoEnBateria.IsBackground = True
+                                    trdApagadoEnBateria.Start()
+                                    ' The low-battery countdown keeps its own counter,
+                                    ' intContadorBateriaBaja.
+                                    intContador = intTiempoApagadoFalloEntrada
+                                End If
+                            End If
                             If (bApagadoFalloEntrada = True) Then
-                                NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intTiempoApagadoFalloEntrada.ToString, ToolTipIcon.Warning)
-                                lbEstado.Text = "FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intTiempoApagadoFalloEntrada.ToString
-                                TrazaLog.Debug("FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intTiempoApagadoFalloEntrada.ToString)
-                                trdApagadoEnBateria = New Threading.Thread(AddressOf ApagadoEnBateria)
-                                trdApagadoEnBateria.IsBackground = True
-                                trdApagadoEnBateria.Start()
-                                ' intContador is shared by both countdowns. Whichever alarm starts
-                                ' last overwrites it.
-                                intContador = intTiempoApagadoFalloEntrada
-                            End If
-                        End If
-                        If (bApagadoFalloEntrada = True) Then
-                            If (bApagadoCancelado = True) Then
-                                lbEstado.Text = "FALLO ENTRADA CORRIENTE: Apagado automático cancelado"
-                            Else
-                                lbEstado.Text = "FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intContador.ToString
-                                ' This countdown is for display only; the real shutdown time comes
-                                ' from the thread's Sleep. Each pass subtracts the sample time
-                                ' plus 2 s. With a 60 s delay and 5 s sampling, it shows 60, 53,
-                                ' 46… and is clamped at 0.
-                                intContador -= intTiempoMuestreo + 2 'Se le suma al contador la duración de la llamada al modbus para compensar tiempos - 1 segundo de prescisión
-                                If (intContador < 0) Then
-                                    intContador = 0
+                                If (bApagadoCancelado = True) Then
+                                    lbEstado.Text = "FALLO ENTRADA CORRIENTE: Apagado automático cancelado"
+                                Else
+                                    lbEstado.Text = "FALLO ENTRADA CORRIENTE: El sistema se apagará en: " & intContador.ToString
+                                    ' This countdown is for display only; the real shutdown time comes
+                                    ' from the thread's Sleep. Each pass subtracts the sample time
+                                    ' plus 2 s. With a 60 s delay and 5 s sampling, it shows 60, 53,
+                                    ' 46… and is clamped at 0.
+                                    intContador -= intTiempoMuestreo + 2 'Se le suma al contador la duración de la llamada al modbus para compensar tiempos - 1 segundo de prescisión
+                                    If (intContador < 0) Then
+                                        intContador = 0
+                                    End If
                                 End If
+
+                            End If
+
+                            bTempFalloEntrada = True
+
+
+                        Else
+                            ' Mains is back: the pending shutdown thread is aborted and the latch
+                            ' cleared, so a later failure starts a fresh countdown.
+                            If (bTempFalloEntrada = True) Then
+                                If (trdApagadoEnBateria IsNot Nothing) Then
+                                    trdApagadoEnBateria.Abort()
+                                End If
+                                bTempFalloEntrada = False
+                                NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "FIN ALARMA:Fallo en entrada de corriente, el saí está en batería", ToolTipIcon.Info)
+                                lbEstado.Text = "FIN ALARMA:Fallo en entrada de corriente, el saí está en batería"
+                                TrazaLog.Debug("FIN ALARMA:Fallo en entrada de corriente, el saí está en batería")
                             End If
 
                         End If
 
-                        bTempFalloEntrada = True
 
+                        'Compruebo si la tensión de la batería es baja
+                        If (mEstado.BatteryVoltLow = 1) Then
+                            ' Same latch scheme as the input-fail alarm, using bTempBateriaBaja and
+                            ' trdApagadoBateriaBaja.
+                            If (bTempBateriaBaja = False) Then
+                                NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "ALARMA:La batería del SAI está baja", ToolTipIcon.Warning)
+                                lbEstado.Text = "ALARMA:La batería del SAI está baja"
+                                TrazaLog.Debug("ALARMA:La batería del SAI está baja")
+                                'Compruebo si el usuario ha decidido que realice un apagado por batería baja
+                                If (bApagadoBateriaBaja = True) Then
+                                    NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "BATERÍA BAJA: El sistema se apagará en: " & intTiempoApagadoBateriaBaja.ToString, ToolTipIcon.Warning)
+                                    TrazaLog.Debug("BATERÍA BAJA: El sistema se apagará en: " & intTiempoApagadoBateriaBaja.ToString)
+                                    lbEstado.Text = "BATERÍA BAJA: El sistema se apagará en: " & intTiempoApagadoBateriaBaja.ToString
+                                    trdApagadoBateriaBaja = New Threading.Thread(AddressOf ApagadoBateriaBaja)
+                                    trdApagadoBateriaBaja.IsBackground = True
+                                    trdApagadoBateriaBaja.Start()
+                                    intContadorBateriaBaja = intTiempoApagadoBateriaBaja
 
-                    Else
-                        ' Mains is back: the pending shutdown thread is aborted and the latch
-                        ' cleared, so a later failure starts a fresh countdown.
-                        If (bTempFalloEntrada = True) Then
-                            If (trdApagadoEnBateria IsNot Nothing) Then
-                                trdApagadoEnBateria.Abort()
+                                End If
+
                             End If
-                            bTempFalloEntrada = False
-                            NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "FIN ALARMA:Fallo en entrada de corriente, el saí está en batería", ToolTipIcon.Info)
-                            lbEstado.Text = "FIN ALARMA:Fallo en entrada de corriente, el saí está en batería"
-                            TrazaLog.Debug("FIN ALARMA:Fallo en entrada de corriente, el saí está en batería")
-                        End If
-
-                    End If
-
-
-                    'Compruebo si la tensión de la batería es baja
-                    If (mEstado.BatteryVoltLow = 1) Then
-                        ' Same latch scheme as the input-fail alarm, using bTempBateriaBaja and
-                        ' trdApagadoBateriaBaja.
-                        If (bTempBateriaBaja = False) Then
-                            NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "ALARMA:La batería del SAI está baja", ToolTipIcon.Warning)
-                            lbEstado.Text = "ALARMA:La batería del SAI está baja"
-                            TrazaLog.Debug("ALARMA:La batería del SAI está baja")
-                            'Compruebo si el usuario ha decidido que realice un apagado por batería baja
                             If (bApagadoBateriaBaja = True) Then
-                                NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "BATERÍA BAJA: El sistema se apagará en: " & intTiempoApagadoBateriaBaja.ToString, ToolTipIcon.Warning)
-                                TrazaLog.Debug("BATERÍA BAJA: El sistema se apagará en: " & intTiempoApagadoBateriaBaja.ToString)
-                                lbEstado.Text = "BATERÍA BAJA: El sistema se apagará en: " & intTiempoApagadoBateriaBaja.ToString
-                                trdApagadoBateriaBaja = New Threading.Thread(AddressOf ApagadoBateriaBaja)
-                                trdApagadoBateriaBaja.IsBackground = True
-                                trdApagadoBateriaBaja.Start()
-                                intContador = intTiempoApagadoBateriaBaja
-
-                            End If
-
-                        End If
-                        If (bApagadoBateriaBaja = True) Then
-                            If (bApagadoCancelado = True) Then
-                                lbEstado.Text = "BATERÍA BAJA: Apagado automático cancelado"
-                            Else
-                                lbEstado.Text = "BATERÍA BAJA: El sistema se apagará en: " & intContador.ToString
-                                intContador -= intTiempoMuestreo + 2 'Se le suma al contador la duración de la llamada al modbus para compensar tiempos - 1 segundo de prescisión
-                                If (intContador < 0) Then
-                                    intContador = 0
+                                If (bApagadoCancelado = True) Then
+                                    lbEstado.Text = "BATERÍA BAJA: Apagado automático cancelado"
+                                Else
+                                    lbEstado.Text = "BATERÍA BAJA: El sistema se apagará en: " & intContadorBateriaBaja.ToString
+                                    intContadorBateriaBaja -= intTiempoMuestreo + 2 'Se le suma al contador la duración de la llamada al modbus para compensar tiempos - 1 segundo de prescisión
+                                    If (intContadorBateriaBaja < 0) Then
+                                        intContadorBateriaBaja = 0
+                                    End If
                                 End If
                             End If
-                        End If
-                        bTempBateriaBaja = True
+                            bTempBateriaBaja = True
 
-                    Else
+                        Else
 
-                        ' Battery no longer low: abort the pending shutdown and clear the latch.
-                        If (bTempBateriaBaja = True) Then
-                            If (trdApagadoBateriaBaja IsNot Nothing) Then
-                                trdApagadoBateriaBaja.Abort()
+                            ' Battery no longer low: abort the pending shutdown and clear the latch.
+                            If (bTempBateriaBaja = True) Then
+                                If (trdApagadoBateriaBaja IsNot Nothing) Then
+                                    trdApagadoBateriaBaja.Abort()
+                                End If
+                                bTempBateriaBaja = False
+
+                                NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "FIN ALARMA:La batería del SAI está baja", ToolTipIcon.Info)
+                                TrazaLog.Debug("FIN ALARMA:La batería del SAI está baja")
+                                lbEstado.Text = "FIN ALARMA:La batería del SAI está baja"
+
                             End If
-                            bTempBateriaBaja = False
 
-                            NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "FIN ALARMA:La batería del SAI está baja", ToolTipIcon.Info)
-                            TrazaLog.Debug("FIN ALARMA:La batería del SAI está baja")
-                            lbEstado.Text = "FIN ALARMA:La batería del SAI está baja"
 
                         End If
 
 
-                    End If
+                        'Compruebo si se agoto la autonomía
+                        If (mEstado.BatteryEOD <> 0) Then
 
+                            NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "AVISO FIN DE AUTONOMÍA", ToolTipIcon.Warning)
+                            TrazaLog.Debug("AVISO FIN DE AUTONOMÍA")
+                            lbEstado.Text = "AVISO FIN DE AUTONOMÍA"
 
-                    'Compruebo si se agoto la autonomía
-                    If (mEstado.BatteryEOD <> 0) Then
+                            If (bApagadoFinAutonomia = True) Then System.Diagnostics.Process.Start("shutdown.exe", " -s -t 0 -f")
 
-                        NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "AVISO FIN DE AUTONOMÍA", ToolTipIcon.Warning)
-                        TrazaLog.Debug("AVISO FIN DE AUTONOMÍA")
-                        lbEstado.Text = "AVISO FIN DE AUTONOMÍA"
+                        End If
 
-                        If (bApagadoFinAutonomia = True) Then System.Diagnostics.Process.Start("shutdown.exe", " -s -t 0 -f")
-
-                    End If
-
+                              End Sub)
                 End If
 
                 ' The port is closed on every pass and reopened on the next, so it is never held
@@ -339,10 +340,11 @@ Public Class frmPrincipal
 
 
     ''' <summary>
-    ''' Closing is always cancelled, so the window close box and Me.Close only hide the form to the
-    ''' tray. Only End in the Salir handlers stops the program.
+    ''' Closing is cancelled, so the window close box and Me.Close only hide the form to the tray.
+    ''' Only End in the Salir handlers stops the program, or the end of the Windows session.
     ''' </summary>
-    Private Sub frmPrincipal_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmPrincipal_Closing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+        If (e.CloseReason = CloseReason.WindowsShutDown) Then Exit Sub
 
         e.Cancel = True
         NotifyIcon1.ShowBalloonTip(2000, "Sistema de monitorización Hectrónica", "El sistema de monitorización sigue en ejecución en modo minimizado", ToolTipIcon.Info)

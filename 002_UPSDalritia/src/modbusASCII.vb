@@ -153,18 +153,30 @@ Class modbusASCII
             ' Extraemos los registros de 4 caracteres hex
             '################################################
             For i = 0 To strCadena.Length - 4 Step 4
-                ' Each register is 4 hex characters parsed as an unsigned 16-bit value. The
-                ' reply's LRC is never checked.
+                ' Each register is 4 hex characters parsed as an unsigned 16-bit value. SendFc3
+                ' has already checked the reply's LRC.
                 response(n) = UInt16.Parse(strCadena.Substring(i, 4), NumberStyles.AllowHexSpecifier)
                 n += 1
             Next
         Catch ex As Exception
-            ' Parse errors are only shown here and not rethrown, so SendFc3 still returns True. n
-            ' is the count of registers stored before the error.
-            MessageBox.Show(n.ToString + ":" + ex.Message)
+            ' Parse errors go to SendFc3, which returns False with the error in modbusStatus. n is
+            ' the count of registers stored before the error.
+            Throw New FormatException(n.ToString + ":" + ex.Message, ex)
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' The bytes of the reply line, its LRC included, add up to 0 in 8 bits.
+    ''' </summary>
+    Private Function LRCCorrecto(ByVal strCadena As String) As Boolean
+        Dim intSuma As Integer = 0
+        Dim strTrama As String = strCadena.TrimEnd(ChrW(13))
+        For i As Integer = 1 To strTrama.Length - 2 Step 2
+            intSuma += Convert.ToInt32(strTrama.Substring(i, 2), 16)
+        Next
+        Return (intSuma And 255) = 0
+    End Function
 
     ''' <summary>
     ''' start and registers are Byte here and are widened to UShort in BuildMessage, so only 0 to
@@ -206,6 +218,12 @@ Class modbusASCII
                 'Leemos la trama de respuesta
                 '----------------------------------------------
                 strRespuesta = sp.ReadLine()
+                ' A reply from another address or for another function (an exception reply has the
+                ' function code plus &H80), or with a wrong LRC, carries no registers.
+                If Not strRespuesta.StartsWith(":" & address.ToString("X2") & func.ToString("X2")) OrElse Not LRCCorrecto(strRespuesta) Then
+                    modbusStatus = "Respuesta no válida: " & strRespuesta.Trim()
+                    Return False
+                End If
                 '----------------------------------------------
                 'extraemos los datos del string leido
                 '----------------------------------------------

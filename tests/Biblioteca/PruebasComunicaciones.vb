@@ -32,6 +32,12 @@ Public Class PruebasComunicaciones
         End Using
         Dim objSinPuerto As New PuertoSerie(New ConfigPuertoSerie With {.NombrePuerto = "/dev/ttyUSB96"})
         Assert.IsType(Of PuertoSerieNombreIncorrectoException)(Assert.Throws(Of PuertoSerieException)(Sub() objSinPuerto.Abrir()).InnerException)
+        ' Tras un Abrir fallido, otro Abrir lo vuelve a intentar
+        Using objOtroLado As New Socat("/dev/ttyUSB96")
+            objSinPuerto.Abrir()
+            Assert.True(objSinPuerto.EstaAbierto)
+            objSinPuerto.Cerrar()
+        End Using
     End Sub
 
     ''' <summary>

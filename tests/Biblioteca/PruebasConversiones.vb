@@ -91,6 +91,10 @@ Public Class PruebasConversiones
         Public Campo As Integer
     End Class
 
+    Private Class TablaTipada
+        Inherits DataTable
+    End Class
+
     <Fact>
     Public Sub ListasATablaYVistaYEnterosATexto()
         Dim lst As New List(Of Producto) From {New Producto With {.Nombre = "a", .Precio = 2D}, New Producto With {.Nombre = "b"}}
@@ -105,9 +109,11 @@ Public Class PruebasConversiones
         objDatos.Tables.Add(objTabla)
         Assert.Same(objTabla, ConversorHelper.ObjectToDataView(objDatos).Table)
         Assert.Null(ConversorHelper.ObjectToDataView(New List(Of Integer)))
+        ' Una tabla tipada deriva de DataTable
+        Assert.NotNull(ConversorHelper.ObjectToDataView(New TablaTipada))
         Assert.Equal("4,7,8", ConversorHelper.ListIntToString(New List(Of Integer) From {4, 7, 8}))
         Assert.Equal({4, 7, 8}, ConversorHelper.StringToListInt("4, 7,8").ToArray())
-        Assert.Null(ConversorHelper.StringToListInt("4"))
+        Assert.Equal({4}, ConversorHelper.StringToListInt(ConversorHelper.ListIntToString(New List(Of Integer) From {4})).ToArray())
         Assert.Throws(Of FormatException)(Function() ConversorHelper.StringToListInt("4,,7"))
     End Sub
 
@@ -120,6 +126,7 @@ Public Class PruebasConversiones
         Assert.True(ConversorHelper.IsNumeric2(True))
         Assert.True(ConversorHelper.IsDateTime("31/12/2020"))
         Assert.False(ConversorHelper.IsDateTime("32/12/2020"))
+        Assert.False(ConversorHelper.IsDateTime("ref 31/12/2020 x"))
         Assert.True(ConversorHelper.IsDateTime(CObj("2020-12-31")))
         Assert.False(ConversorHelper.IsDateTime2(5))
         Assert.True(ConversorHelper.IsDateTime2(Date.Now))
@@ -140,15 +147,23 @@ Public Class PruebasConversiones
         Assert.True(ExpresionesRegularesHelper.ValidarLongitudTexto("abc", 3))
         Assert.False(ExpresionesRegularesHelper.ValidarLongitudTexto("abcd", 3))
         Assert.True(ExpresionesRegularesHelper.ValidarFecha("01/02/2020"))
+        Assert.False(ExpresionesRegularesHelper.ValidarFecha("31/02/2020"))
+        Assert.False(ExpresionesRegularesHelper.ValidarFecha("el 01/02/2020"))
         Assert.Equal("01234567Z", ExpresionesRegularesHelper.NormalizarNif("1234567z"))
         Assert.Equal("X1234567L", ExpresionesRegularesHelper.NormalizarNif("X1234567L"))
         Assert.True(ExpresionesRegularesHelper.ValidarNif("12345678Z"))
         Assert.True(ExpresionesRegularesHelper.ValidarNif("12345678z"))
         Assert.False(ExpresionesRegularesHelper.ValidarNif("12345678A"))
+        ' NIE: la X vale 0, la Y 1 y la Z 2
+        Assert.True(ExpresionesRegularesHelper.ValidarNif("Y1234567X"))
+        Assert.True(ExpresionesRegularesHelper.ValidarNif("Z1234567R"))
         Assert.Throws(Of Exception)(Function() ExpresionesRegularesHelper.ValidarNif("1234Z"))
         Assert.True(ExpresionesRegularesHelper.ValidarCif("B12345674"))
         Assert.False(ExpresionesRegularesHelper.ValidarCif("B12345675"))
         Assert.True(ExpresionesRegularesHelper.ValidarCif("A58818501"))
+        ' Control con letra, como el de los organismos públicos
+        Assert.True(ExpresionesRegularesHelper.ValidarCif("Q2826000H"))
+        Assert.False(ExpresionesRegularesHelper.ValidarCif("Q2826000G"))
         Assert.False(ExpresionesRegularesHelper.ValidarCif("B12"))
         Assert.True(ExpresionesRegularesHelper.SoloLetrasNumeros("Año2020"))
         Assert.False(ExpresionesRegularesHelper.SoloLetrasNumeros("a-b"))
@@ -205,6 +220,11 @@ Public Class PruebasConversiones
         Process.Start("chmod", "+x " & strFichero).WaitForExit()
         Funciones.EjecutarFichero(strFichero, Nothing, ProcessWindowStyle.Normal, True, Nothing)
         Assert.True(Espera(Function() File.Exists(strFichero & ".ok"), 20))
+        ' Con el shell del sistema y pidiendo el resultado, espera a que termine
+        File.Delete(strFichero & ".ok")
+        strResultado = String.Empty
+        Funciones.EjecutarFichero(strFichero, Nothing, ProcessWindowStyle.Normal, True, strResultado)
+        Assert.True(File.Exists(strFichero & ".ok"))
         Assert.Throws(Of ComponentModel.Win32Exception)(Sub() Funciones.EjecutarFichero(Path.Combine(strCarpeta, "noexiste")))
     End Sub
 

@@ -43,6 +43,11 @@ Public Class PruebasSeguridad
         Dim strFicheroCifrado As String = objCripto.EncriptarFichero(strFichero, strClave)
         File.WriteAllBytes(strFichero, Convert.FromBase64String(strFicheroCifrado))
         Assert.Equal("contenido del fichero", objCripto.DesencriptarFichero(strFichero, strClave))
+        ' Un fichero mayor que lo que cifra la clave de una vez
+        Dim strLargo As String = New String("x"c, 300) & "ñ"
+        File.WriteAllText(strFichero, strLargo)
+        File.WriteAllBytes(strFichero, Convert.FromBase64String(objCripto.EncriptarFichero(strFichero, strClave)))
+        Assert.Equal(strLargo, objCripto.DesencriptarFichero(strFichero, strClave))
     End Sub
 
     <Fact>
@@ -79,6 +84,9 @@ Public Class PruebasSeguridad
         Dim strFirma As String = objCripto.Firmar("documento")
         Assert.True(objCripto.VerificarFirma("documento", strFirma))
         Assert.False(objCripto.VerificarFirma("documento cambiado", strFirma))
+        ' Otra instancia firma después, y una nueva verifica la primera firma
+        Call New CriptografiaASimetrica(penuAlgoritmo, penuHash).Firmar("otro documento")
+        Assert.True(New CriptografiaASimetrica(penuAlgoritmo, penuHash).VerificarFirma("documento", strFirma))
     End Sub
 
     <Fact>

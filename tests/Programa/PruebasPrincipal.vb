@@ -58,6 +58,9 @@ Public Class PruebasPrincipal
     <Fact>
     Public Sub Muestreo_MuestraLasMedidasDelSAIEscaladas()
         ConPrincipal(Sub(f, sai)
+                         ' Las etiquetas solo se tocan desde el hilo del formulario
+                         Dim bolDesdeOtroHilo As Boolean = False
+                         AddHandler f.lblBypassVoltPH_A.TextChanged, Sub() bolDesdeOtroHilo = bolDesdeOtroHilo OrElse f.InvokeRequired
                          Assert.True(Espera(Function() f.lbEstado.Text = "OK"), f.lblEstadoComunicación.Text)
                          Dim d As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                          Assert.Equal("230" & d & "1V", f.lblBypassVoltPH_A.Text)
@@ -70,6 +73,7 @@ Public Class PruebasPrincipal
                          ' El fichero se vuelve a leer en cada pasada
                          sai.Registro(3, 1, 2200)
                          Assert.True(Espera(Function() f.lblBypassVoltPH_A.Text = "220V"))
+                         Assert.False(bolDesdeOtroHilo)
                      End Sub)
     End Sub
 
@@ -212,6 +216,32 @@ Public Class PruebasPrincipal
     End Sub
 
     <Fact>
+    Public Sub Configuracion_AceptarQueNoPuedeGuardarAvisaYNoDaPorAceptado()
+        ConPrincipal(Sub(f, sai)
+                         Dim objConfig = Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.None)
+                         objConfig.AppSettings.Settings.Remove("log.pathBackup")
+                         objConfig.Save(Configuration.ConfigurationSaveMode.Modified)
+                         Dim strAviso As String = Nothing
+                         Dim bolAceptado As Boolean = True
+                         AlAbrirse("frmConfiguracion", Sub(d)
+                                                           Dim c = CType(d, frmConfiguracion)
+                                                           c.txtTiempoPooling.Text = "7"
+                                                           AlAbrirse("MessageBoxForm", Sub(a)
+                                                                                           strAviso = a.Text
+                                                                                           a.Close()
+                                                                                       End Sub)
+                                                           c.OK_Button.PerformClick()
+                                                           bolAceptado = c.bAceptar
+                                                           c.Cancel_Button.PerformClick()
+                                                       End Sub)
+                         f.ConfiguraciónToolStripMenuItem.PerformClick()
+                         Assert.Equal("Hectrónica", strAviso)
+                         Assert.False(bolAceptado)
+                         Assert.Equal("1", LeeConfiguracion("TiempoMuestreo"))
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Configuracion_CajasDeTiempoFiltranTeclasYAvisanDeValoresNoValidos()
         EnHiloUI(Sub()
                      Using c As New frmConfiguracion
@@ -280,6 +310,13 @@ Public Class PruebasPrincipal
                          Assert.True(f.Visible)
                          ' Mono vuelve a lanzar Load al recrear la ventana: no debe haber otro muestreo
                          Assert.Equal(intAntes + 1, Inicios())
+                         ' Al cerrar la sesión de Windows la ventana se cierra de verdad (Closing y
+                         ' FormClosing, como los lanza el formulario)
+                         Dim objCierre As New Windows.Forms.FormClosingEventArgs(Windows.Forms.CloseReason.WindowsShutDown, False)
+                         For Each strEvento As String In {"OnClosing", "OnFormClosing"}
+                             GetType(Windows.Forms.Form).GetMethod(strEvento, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {objCierre})
+                         Next
+                         Assert.False(objCierre.Cancel)
                      End Sub)
     End Sub
 

@@ -220,7 +220,8 @@ Namespace IO
         ''' <summary>
         ''' The suffix comes from the date passed in. The listener passes the date of the period
         ''' being closed, so the archive is named after the month it holds. An existing archive with
-        ''' the same name is overwritten, and CreateText then empties the live file.
+        ''' the same name is overwritten, and CreateText then empties the live file. A missing live
+        ''' file is not copied, only created.
         ''' </summary>
         Friend Shared Sub RotaFicheroPorMes(ByVal PathyNombreFichero As String, ByVal pdatFecha As Date)
             Dim lobjDirectorio As DirectoryInfo
@@ -233,7 +234,7 @@ Namespace IO
                 lobjDirectorio.Create()
             End If
 
-            lobjFichero.CopyTo(PathyNombreFichero & "." & pdatFecha.ToString("yyyyMM"), True)
+            If lobjFichero.Exists Then lobjFichero.CopyTo(PathyNombreFichero & "." & pdatFecha.ToString("yyyyMM"), True)
             lobjFichero.CreateText.Close()
             lobjFichero.CreationTime = Date.Now
         End Sub
@@ -251,7 +252,7 @@ Namespace IO
                 lobjDirectorio.Create()
             End If
 
-            lobjFichero.CopyTo(PathyNombreFichero & "." & pdatFecha.ToString("yyyyMMdd_HH"), True)
+            If lobjFichero.Exists Then lobjFichero.CopyTo(PathyNombreFichero & "." & pdatFecha.ToString("yyyyMMdd_HH"), True)
             lobjFichero.CreateText.Close()
             lobjFichero.CreationTime = Date.Now
         End Sub
@@ -269,7 +270,7 @@ Namespace IO
                 lobjDirectorio.Create()
             End If
 
-            lobjFichero.CopyTo(PathyNombreFichero & "." & pdatFecha.ToString("yyyyMMdd"), True)
+            If lobjFichero.Exists Then lobjFichero.CopyTo(PathyNombreFichero & "." & pdatFecha.ToString("yyyyMMdd"), True)
             lobjFichero.CreateText.Close()
             lobjFichero.CreationTime = Date.Now
         End Sub

@@ -170,9 +170,10 @@ Namespace Log
                             End If
                         Case TratamientoFicheros.ModoRotado.PorTamanio
                             mintNumeroRotaciones = 0 'Lo asignamos a cero ya que no es de interés.
+                            mlngTamanioActual = TratamientoFicheros.TamanioFichero(mstrPathFichero)
                         Case TratamientoFicheros.ModoRotado.PorTamanioyNumero
-                            ' Counting starts from the bytes already on disk, so after a restart
-                            ' the file keeps growing toward the same limit.
+                            ' In both size modes counting starts from the bytes already on disk,
+                            ' so after a restart the file keeps growing toward the same limit.
                             mlngTamanioActual = TratamientoFicheros.TamanioFichero(mstrPathFichero)
                     End Select
 

@@ -118,7 +118,7 @@ Namespace Log
             Finally
                 'Cerramos el lock sobre el objeto de trace.
                 'Si no existe, lanzaría una haunt y se pondría a pensar un rato.
-                mobjBloq.ReleaseWriterLock()
+                If mobjBloq.IsWriterLockHeld Then mobjBloq.ReleaseWriterLock()
             End Try
         End Sub
 

@@ -13,10 +13,10 @@ Namespace Xml
         Inherits XmlDocument
 
         ''' <summary>
-        ''' Shared by every call: each public validator resets it, loads the document, and returns
-        ''' whatever ValidacionRetorno appended meanwhile.
+        ''' One per thread: each public validator resets it, loads the document, and returns
+        ''' whatever ValidacionRetorno appended meanwhile on the same thread.
         ''' </summary>
-        Private Shared mstrErrorValidacion As String
+        <ThreadStatic()> Private Shared mstrErrorValidacion As String
 
 
         'Descripcion: Valida una cadena de texto. 

@@ -366,7 +366,7 @@ Public Class PuertoSerie
                     'Lanzamos el evento de conexión (desconexión)
                     If Not OnCambioEstadoConexion Is Nothing Then
                         ' Break only reports the current state and leaves SinConexion as it is.
-                        OnCambioEstadoConexion.Invoke(Me, New PuertoSerieEventArgument(moPuerto.IsOpen, SinConexion))
+                        OnCambioEstadoConexion.Invoke(Me, New PuertoSerieEventArgument(moPuerto IsNot Nothing AndAlso moPuerto.IsOpen, SinConexion))
                     End If
 
                 Case SerialPinChange.CDChanged
@@ -419,14 +419,16 @@ Public Class PuertoSerie
             ReAbrir()
 
         Finally
-            ' Released under the same flag that guarded the acquire.
-            If Not mbolAbriendo Then mobjBloqConexion.ReleaseWriterLock()
+            ' Released only if this thread holds it: the wait may have timed out, or Abrir on
+            ' another thread may hold it.
+            If mobjBloqConexion.IsWriterLockHeld Then mobjBloqConexion.ReleaseWriterLock()
 
             'Lanzamos el evento de conexión (desconexión)
             If Not OnCambioEstadoConexion Is Nothing Then
                 ' Raised on every pin change, Ring included, so a CD, CTS or DSR change already
-                ' reported above reaches listeners twice.
-                OnCambioEstadoConexion.Invoke(Me, New PuertoSerieEventArgument(moPuerto.IsOpen, SinConexion))
+                ' reported above reaches listeners twice. Cerrar on another thread may have left no
+                ' port, which counts as closed.
+                OnCambioEstadoConexion.Invoke(Me, New PuertoSerieEventArgument(moPuerto IsNot Nothing AndAlso moPuerto.IsOpen, SinConexion))
             End If
         End Try
     End Sub
@@ -592,7 +594,6 @@ Public Class PuertoSerie
                     Else
                         .Encoding = System.Text.Encoding.ASCII
                     End If
-                    .ReadTimeout = TIMEOUT_LECTURA
 
 
                 End With
@@ -807,7 +808,7 @@ Public Class PuertoSerie
         Finally
             'En cualquier caso, nos vamos del método
             'Desbloqueamos el proceso
-            mobjBloqConexion.ReleaseReaderLock()
+            If mobjBloqConexion.IsReaderLockHeld Then mobjBloqConexion.ReleaseReaderLock()
         End Try
 
         ' Only True is ever returned; every failure is an exception.
@@ -856,10 +857,10 @@ Public Class PuertoSerie
     ''' <summary> Deja la clase en estado desconectado y resetea las variables internas </summary> 
     ''' <remarks></remarks>
     Private Sub EstableceValoresSinAbrir()
-        'No estamos parados
-        mbolParado = False
-        ' mbolParado is left False, so after a failed open another Abrir returns at once until
-        ' Cerrar has run. ReAbrir calls both.
+        'Estamos parados
+        mbolParado = True
+        ' Marked as stopped, so another Abrir tries again, and the poll, which ReAbrir may have
+        ' reached, stops until an Abrir succeeds.
         mobjTimer.Enabled = False
         'No hay conexión por defecto
         SinConexion = True

@@ -190,8 +190,16 @@ Namespace Seguridad.Criptografia
                             'Establezco los parametros
                             objRSA.FromXmlString(pstrClavePrivada)
 
-                            'Encripto el fichero
-                            arrEncriptado = objRSA.Encrypt(arrFichero, False)
+                            'Encripto el fichero en bloques de lo que admite la clave (su tamaño
+                            'menos los 11 bytes del relleno); cada bloque cifrado ocupa la clave
+                            Dim intBloque As Integer = objRSA.KeySize \ 8 - 11
+                            Dim lstEncriptado As New List(Of Byte)
+                            Dim intInicio As Integer = 0
+                            Do
+                                lstEncriptado.AddRange(objRSA.Encrypt(arrFichero.Skip(intInicio).Take(intBloque).ToArray(), False))
+                                intInicio += intBloque
+                            Loop While intInicio < arrFichero.Length
+                            arrEncriptado = lstEncriptado.ToArray()
 
                             'Paso a cadena el fichero
                             strTextoEncriptado = Convert.ToBase64String(arrEncriptado)
@@ -455,8 +463,13 @@ Namespace Seguridad.Criptografia
                             'Establezco claves publicas
                             objAsiometrico.FromXmlString(pstrClavePublica)
 
-                            'Desencripto el fichero
-                            arrDesencriptado = objAsiometrico.Decrypt(arrFichero, False)
+                            'Desencripto el fichero bloque a bloque, del tamaño de la clave
+                            Dim intBloque As Integer = objAsiometrico.KeySize \ 8
+                            Dim lstDesencriptado As New List(Of Byte)
+                            For intInicio As Integer = 0 To arrFichero.Length - 1 Step intBloque
+                                lstDesencriptado.AddRange(objAsiometrico.Decrypt(arrFichero.Skip(intInicio).Take(intBloque).ToArray(), False))
+                            Next
+                            arrDesencriptado = lstDesencriptado.ToArray()
 
                             'Paso de array a cadena
                             strTextoEncriptado = objCodificacion.GetString(arrDesencriptado)
@@ -532,8 +545,9 @@ Namespace Seguridad.Criptografia
 
                             Case EAlgoritmoAsimetrico.RSA
 
-                                'Genero los parametros
-                                Parametros(Of RSAParameters).Generar(objAsimetrico)
+                                'Genero los parametros, si no los hay ya en el proceso: una firma anterior
+                                'se sigue pudiendo verificar
+                                If Parametros(Of RSAParameters).Publicos.Modulus Is Nothing Then Parametros(Of RSAParameters).Generar(objAsimetrico)
 
                                 'Establezco claves
                                 DirectCast(objAsimetrico, RSACryptoServiceProvider).ImportParameters(Parametros(Of RSAParameters).Privados)
@@ -548,8 +562,8 @@ Namespace Seguridad.Criptografia
 
                             Case EAlgoritmoAsimetrico.DSA
 
-                                'Genero los parametros
-                                Parametros(Of DSAParameters).Generar(objAsimetrico)
+                                'Genero los parametros, si no los hay ya en el proceso
+                                If Parametros(Of DSAParameters).Publicos.Y Is Nothing Then Parametros(Of DSAParameters).Generar(objAsimetrico)
 
                                 'Establezco las claves
                                 DirectCast(objAsimetrico, DSACryptoServiceProvider).ImportParameters(Parametros(Of DSAParameters).Privados)
@@ -635,7 +649,7 @@ Namespace Seguridad.Criptografia
 
                                 Case EAlgoritmoAsimetrico.RSA
 
-                                    If mobjParametrosRSA Is Nothing Then
+                                    If Parametros(Of RSAParameters).Publicos.Modulus Is Nothing Then
 
                                         'Genero los parametros
                                         Parametros(Of RSAParameters).Generar(objAsimetrico)
@@ -653,7 +667,7 @@ Namespace Seguridad.Criptografia
 
                                 Case EAlgoritmoAsimetrico.DSA
 
-                                    If mobjParametrosDSA Is Nothing Then
+                                    If Parametros(Of DSAParameters).Publicos.Y Is Nothing Then
 
                                         'Genero los parametros
                                         Parametros(Of DSAParameters).Generar(objAsimetrico)
