@@ -70,6 +70,36 @@ Public Class PruebasLog
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Listener que tarda 11 s en escribir la línea "lento".
+    ''' </summary>
+    Private Class ListenerLento
+        Inherits TraceListener
+        Public ReadOnly Entrado As New Threading.ManualResetEventSlim
+        Public Overrides Sub Write(ByVal message As String)
+        End Sub
+        Public Overrides Sub WriteLine(ByVal message As String)
+            If message.EndsWith("- lento") Then
+                Entrado.Set()
+                Threading.Thread.Sleep(11000)
+            End If
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub Traza_QuienNoConsigueElBloqueoEn10SegundosNoFalla()
+        Dim objLento As New ListenerLento
+        Trace.Listeners.Add(objLento)
+        Try
+            Dim objPrimero = Threading.Tasks.Task.Run(Sub() Call New Traza("PruebasTraza").Escribe("lento", TraceLevel.Error))
+            Assert.True(objLento.Entrado.Wait(5000))
+            Call New Traza("PruebasTraza").Escribe("segundo", TraceLevel.Error)
+            Assert.True(objPrimero.Wait(15000))
+        Finally
+            Trace.Listeners.Remove(objLento)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LogSimpleConNivelRotadoYRetencion()
         Dim strCarpeta As String = CarpetaTemporal()
