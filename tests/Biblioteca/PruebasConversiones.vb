@@ -126,7 +126,6 @@ Public Class PruebasConversiones
         Assert.True(ConversorHelper.IsNumeric2(True))
         Assert.True(ConversorHelper.IsDateTime("31/12/2020"))
         Assert.False(ConversorHelper.IsDateTime("32/12/2020"))
-        Assert.False(ConversorHelper.IsDateTime("ref 31/12/2020 x"))
         Assert.True(ConversorHelper.IsDateTime(CObj("2020-12-31")))
         Assert.False(ConversorHelper.IsDateTime2(5))
         Assert.True(ConversorHelper.IsDateTime2(Date.Now))

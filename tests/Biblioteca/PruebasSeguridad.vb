@@ -43,8 +43,9 @@ Public Class PruebasSeguridad
         Dim strFicheroCifrado As String = objCripto.EncriptarFichero(strFichero, strClave)
         File.WriteAllBytes(strFichero, Convert.FromBase64String(strFicheroCifrado))
         Assert.Equal("contenido del fichero", objCripto.DesencriptarFichero(strFichero, strClave))
-        ' Un fichero mayor que lo que cifra la clave de una vez
+        ' Más de lo que cifra la clave de una vez, en texto y en fichero
         Dim strLargo As String = New String("x"c, 300) & "ñ"
+        Assert.Equal(strLargo, objCripto.Desencriptar(objCripto.Encriptar(strLargo, strClave), strClave))
         File.WriteAllText(strFichero, strLargo)
         File.WriteAllBytes(strFichero, Convert.FromBase64String(objCripto.EncriptarFichero(strFichero, strClave)))
         Assert.Equal(strLargo, objCripto.DesencriptarFichero(strFichero, strClave))

@@ -117,7 +117,7 @@ Namespace Seguridad.Criptografia
                             arrTextoEnBytes = objCodificacion.GetBytes(pstrTexto)
 
                             'Encripto el texto en array de bytes
-                            arrEncriptado = objAsimetrico.Encrypt(arrTextoEnBytes, False)
+                            arrEncriptado = EncriptarEnBloques(objAsimetrico, arrTextoEnBytes)
 
                             'Paso a cadena el texto encriptado
                             strTextoEncriptado = Convert.ToBase64String(arrEncriptado)
@@ -190,16 +190,8 @@ Namespace Seguridad.Criptografia
                             'Establezco los parametros
                             objRSA.FromXmlString(pstrClavePrivada)
 
-                            'Encripto el fichero en bloques de lo que admite la clave (su tamaño
-                            'menos los 11 bytes del relleno); cada bloque cifrado ocupa la clave
-                            Dim intBloque As Integer = objRSA.KeySize \ 8 - 11
-                            Dim lstEncriptado As New List(Of Byte)
-                            Dim intInicio As Integer = 0
-                            Do
-                                lstEncriptado.AddRange(objRSA.Encrypt(arrFichero.Skip(intInicio).Take(intBloque).ToArray(), False))
-                                intInicio += intBloque
-                            Loop While intInicio < arrFichero.Length
-                            arrEncriptado = lstEncriptado.ToArray()
+                            'Encripto el fichero
+                            arrEncriptado = EncriptarEnBloques(objRSA, arrFichero)
 
                             'Paso a cadena el fichero
                             strTextoEncriptado = Convert.ToBase64String(arrEncriptado)
@@ -386,7 +378,7 @@ Namespace Seguridad.Criptografia
                             arrTextoEnBytes = Convert.FromBase64String(pstrTexto)
 
                             'Desencripto cadena
-                            arrDesencriptado = objAsiometrico.Decrypt(arrTextoEnBytes, False)
+                            arrDesencriptado = DesencriptarEnBloques(objAsiometrico, arrTextoEnBytes)
 
                             'Transformo array a cadena
                             strTextoEncriptado = objCodificacion.GetString(arrDesencriptado)
@@ -463,13 +455,8 @@ Namespace Seguridad.Criptografia
                             'Establezco claves publicas
                             objAsiometrico.FromXmlString(pstrClavePublica)
 
-                            'Desencripto el fichero bloque a bloque, del tamaño de la clave
-                            Dim intBloque As Integer = objAsiometrico.KeySize \ 8
-                            Dim lstDesencriptado As New List(Of Byte)
-                            For intInicio As Integer = 0 To arrFichero.Length - 1 Step intBloque
-                                lstDesencriptado.AddRange(objAsiometrico.Decrypt(arrFichero.Skip(intInicio).Take(intBloque).ToArray(), False))
-                            Next
-                            arrDesencriptado = lstDesencriptado.ToArray()
+                            'Desencripto el fichero
+                            arrDesencriptado = DesencriptarEnBloques(objAsiometrico, arrFichero)
 
                             'Paso de array a cadena
                             strTextoEncriptado = objCodificacion.GetString(arrDesencriptado)
@@ -839,6 +826,55 @@ Namespace Seguridad.Criptografia
             End Try
 
             Return objAlgoritmo
+
+        End Function
+
+
+        ''' <summary>
+        ''' Encripta los datos en bloques de lo que admite la clave (su tamaño menos los 11 bytes del
+        ''' relleno); cada bloque cifrado ocupa lo que la clave. Datos de un solo bloque dan lo mismo
+        ''' que Encrypt.
+        ''' </summary>
+        ''' <param name="pobjRSA">Algoritmo con la clave establecida</param>
+        ''' <param name="parrDatos">Datos a encriptar</param>
+        ''' <returns>Bloques encriptados, uno tras otro</returns>
+        Private Shared Function EncriptarEnBloques(ByVal pobjRSA As RSACryptoServiceProvider, ByVal parrDatos() As Byte) As Byte()
+
+            Dim intBloque As Integer = pobjRSA.KeySize \ 8 - 11
+            Dim lstEncriptado As New List(Of Byte)
+            Dim intInicio As Integer = 0
+
+            Do
+                lstEncriptado.AddRange(pobjRSA.Encrypt(parrDatos.Skip(intInicio).Take(intBloque).ToArray(), False))
+                intInicio += intBloque
+            Loop While intInicio < parrDatos.Length
+
+            Return lstEncriptado.ToArray()
+
+        End Function
+
+
+        ''' <summary>
+        ''' Desencripta bloque a bloque, del tamaño de la clave, lo que dio EncriptarEnBloques. Unos
+        ''' datos que no son bloques enteros no vienen de ahí y se rechazan.
+        ''' </summary>
+        ''' <param name="pobjRSA">Algoritmo con la clave privada establecida</param>
+        ''' <param name="parrDatos">Bloques encriptados</param>
+        ''' <returns>Datos desencriptados</returns>
+        Private Shared Function DesencriptarEnBloques(ByVal pobjRSA As RSACryptoServiceProvider, ByVal parrDatos() As Byte) As Byte()
+
+            Dim intBloque As Integer = pobjRSA.KeySize \ 8
+            Dim lstDesencriptado As New List(Of Byte)
+
+            If parrDatos.Length Mod intBloque <> 0 Then
+                Throw New CryptographicException("Los datos encriptados no son bloques del tamaño de la clave")
+            End If
+
+            For intInicio As Integer = 0 To parrDatos.Length - 1 Step intBloque
+                lstDesencriptado.AddRange(pobjRSA.Decrypt(parrDatos.Skip(intInicio).Take(intBloque).ToArray(), False))
+            Next
+
+            Return lstDesencriptado.ToArray()
 
         End Function
 
