@@ -300,25 +300,25 @@ Public Class frmConfiguracion
             Using Clave As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey _
             ("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", _
              Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
-            With Clave
-                .OpenSubKey _
-                ("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)?.Close()
-                Select Case bCrear
-                    Case False
-                        ' The "" default handles a missing value, where DeleteValue would throw.
-                        If .GetValue(sAppName, "").ToString <> "" Then
-                            .DeleteValue(sAppName)
-                            sResult = "Ok .. clave eliminada"
-                        Else
-                            sResult = "No se eliminó , por que el programa no iniciaba con windows"
-                        End If
+                With Clave
+                    .OpenSubKey _
+                    ("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)?.Close()
+                    Select Case bCrear
+                        Case False
+                            ' The "" default handles a missing value, where DeleteValue would throw.
+                            If .GetValue(sAppName, "").ToString <> "" Then
+                                .DeleteValue(sAppName)
+                                sResult = "Ok .. clave eliminada"
+                            Else
+                                sResult = "No se eliminó , por que el programa no iniciaba con windows"
+                            End If
 
-                    Case True
-                        .SetValue(sAppName, Application.ExecutablePath.ToString)
-                        ' Returns straight away, so sResult is not used on this path.
-                        Return "Ok .. clave añadida"
-                End Select
-            End With
+                        Case True
+                            .SetValue(sAppName, Application.ExecutablePath.ToString)
+                            ' Returns straight away, so sResult is not used on this path.
+                            Return "Ok .. clave añadida"
+                    End Select
+                End With
             End Using
 
         Catch ex As Exception
