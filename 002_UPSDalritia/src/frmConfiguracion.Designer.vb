@@ -35,7 +35,7 @@ Partial Class frmConfiguracion
         Me.Label7 = New System.Windows.Forms.Label()
         Me.cmbComPort = New System.Windows.Forms.ComboBox()
         Me.ErrorProvider1 = New System.Windows.Forms.ErrorProvider(Me.components)
-        Me.txtTiempoPooling = New System.Windows.Forms.TextBox()
+        Me.txtTiempoMuestreo = New System.Windows.Forms.TextBox()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.chkFinAutonomia = New System.Windows.Forms.CheckBox()
@@ -86,7 +86,7 @@ Partial Class frmConfiguracion
         '
         'GroupBox5
         '
-        Me.GroupBox5.Controls.Add(Me.txtTiempoPooling)
+        Me.GroupBox5.Controls.Add(Me.txtTiempoMuestreo)
         Me.GroupBox5.Controls.Add(Me.Label5)
         Me.GroupBox5.Controls.Add(Me.Label3)
         Me.GroupBox5.Controls.Add(Me.cmbProtocolo)
@@ -167,14 +167,14 @@ Partial Class frmConfiguracion
         '
         Me.ErrorProvider1.ContainerControl = Me
         '
-        'txtTiempoPooling
+        'txtTiempoMuestreo
         '
-        Me.txtTiempoPooling.Enabled = False
-        Me.txtTiempoPooling.Location = New System.Drawing.Point(227, 111)
-        Me.txtTiempoPooling.Name = "txtTiempoPooling"
-        Me.txtTiempoPooling.Size = New System.Drawing.Size(41, 20)
-        Me.txtTiempoPooling.TabIndex = 22
-        Me.txtTiempoPooling.Text = "10"
+        Me.txtTiempoMuestreo.Enabled = False
+        Me.txtTiempoMuestreo.Location = New System.Drawing.Point(227, 111)
+        Me.txtTiempoMuestreo.Name = "txtTiempoMuestreo"
+        Me.txtTiempoMuestreo.Size = New System.Drawing.Size(41, 20)
+        Me.txtTiempoMuestreo.TabIndex = 22
+        Me.txtTiempoMuestreo.Text = "10"
         '
         'Label5
         '
@@ -295,7 +295,7 @@ Partial Class frmConfiguracion
     Friend WithEvents Label3 As Label
     Friend WithEvents cmbProtocolo As ComboBox
     Friend WithEvents ErrorProvider1 As ErrorProvider
-    Friend WithEvents txtTiempoPooling As TextBox
+    Friend WithEvents txtTiempoMuestreo As TextBox
     Friend WithEvents Label5 As Label
     Friend WithEvents GroupBox1 As GroupBox
     Friend WithEvents chkFinAutonomia As CheckBox

@@ -57,15 +57,15 @@ Public Class frmConfiguracion
                 config.AppSettings.Settings("ModeloSAI").Value = cmbTipoSai.SelectedItem.ToString
             End If
             ' The text is stored exactly as typed; nothing here checks that it is a number.
-            config.AppSettings.Settings("TiempoMuestreo").Value = txtTiempoPooling.Text.ToString
+            config.AppSettings.Settings("TiempoMuestreo").Value = txtTiempoMuestreo.Text
 
 
             ' Boolean.ToString gives "True" or "False", which CBool in the Load handler reads
             ' back.
             config.AppSettings.Settings("ApagadoFalloEntrada").Value = chkFalloEntrada.Checked.ToString
-            config.AppSettings.Settings("TiempoApagadoFalloEntrada").Value = txtTiempoDesdeFalloEntrada.Text.ToString
+            config.AppSettings.Settings("TiempoApagadoFalloEntrada").Value = txtTiempoDesdeFalloEntrada.Text
             config.AppSettings.Settings("ApagadoBateriaBaja").Value = chkBateriaBaja.Checked.ToString
-            config.AppSettings.Settings("TiempoApagadoBateriaBaja").Value = txtTiempoDesdeBatBaja.Text.ToString
+            config.AppSettings.Settings("TiempoApagadoBateriaBaja").Value = txtTiempoDesdeBatBaja.Text
             config.AppSettings.Settings("ApagadoFinAutonomia").Value = chkFinAutonomia.Checked.ToString
 
             'Valor fijado por la aplicación
@@ -120,7 +120,7 @@ Public Class frmConfiguracion
 
         cmbProtocolo.Text = config.AppSettings.Settings("Protocolo").Value
 
-        txtTiempoPooling.Text = config.AppSettings.Settings("TiempoMuestreo").Value
+        txtTiempoMuestreo.Text = config.AppSettings.Settings("TiempoMuestreo").Value
        
 
         chkFalloEntrada.Checked = CBool(config.AppSettings.Settings("ApagadoFalloEntrada").Value)
@@ -137,11 +137,11 @@ Public Class frmConfiguracion
         txtTiempoDesdeFalloEntrada.Enabled = chkFalloEntrada.Checked
     End Sub
 
-    Private Sub txtTiempoPooling_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtTiempoMuestreo_TextChanged(sender As Object, e As EventArgs)
 
     End Sub
 
-    Private Sub txtTiempoPooling_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtTiempoPooling.KeyPress
+    Private Sub txtTiempoMuestreo_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtTiempoMuestreo.KeyPress
         Dim number As Integer
         If Int32.TryParse(e.KeyChar, number) Then
             ' number was successfully parsed. 
@@ -270,7 +270,7 @@ Public Class frmConfiguracion
         ValidaTiempos(sender)
     End Sub
 
-    Private Sub txtTiempoPooling_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtTiempoPooling.Validating
+    Private Sub txtTiempoMuestreo_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtTiempoMuestreo.Validating
         ValidaTiempos(sender)
     End Sub
 
@@ -293,7 +293,7 @@ Public Class frmConfiguracion
     ''' returns a status text. CreateSubKey opens the key if it exists and creates it otherwise.
     ''' </summary>
     Private Function start_Up(ByVal bCrear As Boolean) As String
-        Dim sAppName As String = Application.ProductName.ToString()
+        Dim sAppName As String = Application.ProductName
         Dim sResult As String = ""
         Try
             ' Using closes the key on every path, the Return included.
@@ -314,7 +314,7 @@ Public Class frmConfiguracion
                             End If
 
                         Case True
-                            .SetValue(sAppName, Application.ExecutablePath.ToString)
+                            .SetValue(sAppName, Application.ExecutablePath)
                             ' Returns straight away, so sResult is not used on this path.
                             Return "Ok .. clave añadida"
                     End Select
@@ -324,7 +324,7 @@ Public Class frmConfiguracion
         Catch ex As Exception
 
             ' Any registry error becomes the returned message instead of propagating.
-            sResult = ex.Message.ToString
+            sResult = ex.Message
 
         End Try
         Return sResult

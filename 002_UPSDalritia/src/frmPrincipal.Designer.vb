@@ -25,7 +25,7 @@ Partial Class frmPrincipal
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmPrincipal))
         Me.NotifyIcon1 = New System.Windows.Forms.NotifyIcon(Me.components)
-        Me.ContextMenuStrip = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.ContextMenuStripBandeja = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.SalirToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MostrarToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ConfiguraciónToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -67,8 +67,8 @@ Partial Class frmPrincipal
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.picFondo = New System.Windows.Forms.PictureBox()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MinimizarToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SalirToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ConfiguraciónToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.AcerdaDeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -77,7 +77,7 @@ Partial Class frmPrincipal
         Me.btnCancelarApagado = New System.Windows.Forms.Button()
         Me.CancelarApagadoToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CancelarApagadoToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ContextMenuStrip.SuspendLayout()
+        Me.ContextMenuStripBandeja.SuspendLayout()
         Me.grpRectifier.SuspendLayout()
         Me.grpOutput.SuspendLayout()
         Me.GroupBox2.SuspendLayout()
@@ -92,19 +92,19 @@ Partial Class frmPrincipal
         '
         'NotifyIcon1
         '
-        Me.NotifyIcon1.ContextMenuStrip = Me.ContextMenuStrip
+        Me.NotifyIcon1.ContextMenuStrip = Me.ContextMenuStripBandeja
         Me.NotifyIcon1.Icon = CType(resources.GetObject("NotifyIcon1.Icon"), System.Drawing.Icon)
         Me.NotifyIcon1.Text = "Dalritia UPS Monitoring"
         Me.NotifyIcon1.Visible = True
         '
-        'ContextMenuStrip
+        'ContextMenuStripBandeja
         '
-        Me.ContextMenuStrip.AccessibleDescription = "Menú"
-        Me.ContextMenuStrip.AccessibleName = "Menú"
-        Me.ContextMenuStrip.AccessibleRole = System.Windows.Forms.AccessibleRole.TitleBar
-        Me.ContextMenuStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SalirToolStripMenuItem, Me.CancelarApagadoToolStripMenuItem1, Me.MostrarToolStripMenuItem, Me.ConfiguraciónToolStripMenuItem, Me.AcercadeStripMenuItem})
-        Me.ContextMenuStrip.Name = "ContextMenuStrip"
-        Me.ContextMenuStrip.Size = New System.Drawing.Size(172, 136)
+        Me.ContextMenuStripBandeja.AccessibleDescription = "Menú"
+        Me.ContextMenuStripBandeja.AccessibleName = "Menú"
+        Me.ContextMenuStripBandeja.AccessibleRole = System.Windows.Forms.AccessibleRole.TitleBar
+        Me.ContextMenuStripBandeja.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SalirToolStripMenuItem, Me.CancelarApagadoToolStripMenuItem1, Me.MostrarToolStripMenuItem, Me.ConfiguraciónToolStripMenuItem, Me.AcercadeStripMenuItem})
+        Me.ContextMenuStripBandeja.Name = "ContextMenuStripBandeja"
+        Me.ContextMenuStripBandeja.Size = New System.Drawing.Size(172, 136)
         '
         'SalirToolStripMenuItem
         '
@@ -493,8 +493,8 @@ Partial Class frmPrincipal
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.ContextMenuStrip = Me.ContextMenuStrip
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem2})
+        Me.MenuStrip1.ContextMenuStrip = Me.ContextMenuStripBandeja
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuToolStripMenuItem})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.ShowItemToolTips = True
@@ -502,18 +502,18 @@ Partial Class frmPrincipal
         Me.MenuStrip1.TabIndex = 16
         Me.MenuStrip1.Text = "MenuStrip1"
         '
-        'ToolStripMenuItem2
+        'MenuToolStripMenuItem
         '
-        Me.ToolStripMenuItem2.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem3, Me.SalirToolStripMenuItem1, Me.CancelarApagadoToolStripMenuItem, Me.ConfiguraciónToolStripMenuItem1, Me.AcerdaDeToolStripMenuItem})
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(50, 20)
-        Me.ToolStripMenuItem2.Text = "Menú"
+        Me.MenuToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MinimizarToolStripMenuItem, Me.SalirToolStripMenuItem1, Me.CancelarApagadoToolStripMenuItem, Me.ConfiguraciónToolStripMenuItem1, Me.AcerdaDeToolStripMenuItem})
+        Me.MenuToolStripMenuItem.Name = "MenuToolStripMenuItem"
+        Me.MenuToolStripMenuItem.Size = New System.Drawing.Size(50, 20)
+        Me.MenuToolStripMenuItem.Text = "Menú"
         '
-        'ToolStripMenuItem3
+        'MinimizarToolStripMenuItem
         '
-        Me.ToolStripMenuItem3.Name = "ToolStripMenuItem3"
-        Me.ToolStripMenuItem3.Size = New System.Drawing.Size(171, 22)
-        Me.ToolStripMenuItem3.Text = "Minimizar"
+        Me.MinimizarToolStripMenuItem.Name = "MinimizarToolStripMenuItem"
+        Me.MinimizarToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
+        Me.MinimizarToolStripMenuItem.Text = "Minimizar"
         '
         'SalirToolStripMenuItem1
         '
@@ -610,7 +610,7 @@ Partial Class frmPrincipal
         Me.MaximizeBox = False
         Me.Name = "frmPrincipal"
         Me.Text = "Dalritia UPS"
-        Me.ContextMenuStrip.ResumeLayout(False)
+        Me.ContextMenuStripBandeja.ResumeLayout(False)
         Me.grpRectifier.ResumeLayout(False)
         Me.grpRectifier.PerformLayout()
         Me.grpOutput.ResumeLayout(False)
@@ -666,18 +666,18 @@ Partial Class frmPrincipal
     Friend WithEvents toolStripSeparator5 As ToolStripSeparator
     Friend WithEvents AcercadeToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
-    Friend WithEvents ContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ContextMenuStripBandeja As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents SalirToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents MostrarToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ConfiguraciónToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents AcercadeStripMenuItem As ToolStripMenuItem
     Friend WithEvents picFondo As PictureBox
     Friend WithEvents MenuStrip1 As MenuStrip
-    Friend WithEvents ToolStripMenuItem2 As ToolStripMenuItem
+    Friend WithEvents MenuToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents SalirToolStripMenuItem1 As ToolStripMenuItem
     Friend WithEvents ConfiguraciónToolStripMenuItem1 As ToolStripMenuItem
     Friend WithEvents AcerdaDeToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem3 As ToolStripMenuItem
+    Friend WithEvents MinimizarToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents lbEstado As Label
     Friend WithEvents Label11 As Label
     Friend WithEvents btnCancelarApagado As Button

@@ -23,24 +23,24 @@ Public Class frmPrincipal
     Public bTempFalloEntrada As Boolean = False
     Public intContador As Integer
     Public intContadorBateriaBaja As Integer
-    Private trd As Threading.Thread
+    Private trdMuestreo As Threading.Thread
     Private trdApagadoBateriaBaja As Threading.Thread
     Private trdApagadoEnBateria As Threading.Thread
     Public bApagadoCancelado As Boolean = False
 
     Private Sub frmPrincipal_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Mono raises Load again each time ShowInTaskbar recreates the window: start only once.
-        If (trd IsNot Nothing) Then Exit Sub
+        If (trdMuestreo IsNot Nothing) Then Exit Sub
         ' The settings and the log must be ready before the sampling thread starts, because
         ' Muestreo reads strPuertoSerie and intTiempoMuestreo and logs on its first pass.
         InicializaVariables()
         Welvetro.Comun.Utiles.TrazaLog.Inicializa("LogUPSDalritia")
         TrazaLog.Debug("Inicializa aplicación")
 
-        trd = New Threading.Thread(AddressOf Muestreo)
+        trdMuestreo = New Threading.Thread(AddressOf Muestreo)
         ' A background thread does not keep the process alive once the form's thread ends.
-        trd.IsBackground = True
-        trd.Start()
+        trdMuestreo.IsBackground = True
+        trdMuestreo.Start()
 
 
     End Sub
@@ -360,7 +360,7 @@ Public Class frmPrincipal
 
     End Sub
 
-    Private Sub SalirToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles SalirToolStripMenuItem.Click
+    Private Sub SalirToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SalirToolStripMenuItem.Click
         ' End stops the process at once. The sampling thread and any pending shutdown thread end
         ' with it.
         If (MsgBox("¿Esta seguro que desea cerrar el sistema monitorización UPS Hectrónica?", MsgBoxStyle.YesNo, "Hectrónica") = MsgBoxResult.Yes) Then
@@ -384,7 +384,7 @@ Public Class frmPrincipal
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles AcercadeStripMenuItem.Click
+    Private Sub AcercadeStripMenuItem_Click(sender As Object, e As EventArgs) Handles AcercadeStripMenuItem.Click
         Dim form As New frmAcercade
         form.ShowDialog()
     End Sub
@@ -395,7 +395,7 @@ Public Class frmPrincipal
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem3.Click
+    Private Sub MinimizarToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MinimizarToolStripMenuItem.Click
         Me.Close()
 
     End Sub

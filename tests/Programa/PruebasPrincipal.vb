@@ -40,7 +40,7 @@ Public Class PruebasPrincipal
                                  objForm.Show()
                                  pAccion(objForm, objSAI)
                              Finally
-                                 For Each strHilo As String In {"trd", "trdApagadoEnBateria", "trdApagadoBateriaBaja"}
+                                 For Each strHilo As String In {"trdMuestreo", "trdApagadoEnBateria", "trdApagadoBateriaBaja"}
                                      Dim objHilo = CType(GetType(frmPrincipal).GetField(strHilo, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objForm), Threading.Thread)
                                      If objHilo IsNot Nothing Then objHilo.Abort()
                                  Next
@@ -178,12 +178,12 @@ Public Class PruebasPrincipal
         ConPrincipal(Sub(f, sai)
                          AlAbrirse("frmConfiguracion", Sub(d)
                                                            Dim c = CType(d, frmConfiguracion)
-                                                           Assert.Equal("1", c.txtTiempoPooling.Text)
+                                                           Assert.Equal("1", c.txtTiempoMuestreo.Text)
                                                            Assert.Equal("MODBUS", c.cmbProtocolo.Text)
                                                            Assert.Equal("HAT1101S", c.cmbTipoSai.Text)
                                                            Assert.False(c.chkFinAutonomia.Checked)
                                                            Assert.False(c.txtTiempoDesdeFalloEntrada.Enabled)
-                                                           c.txtTiempoPooling.Text = "7"
+                                                           c.txtTiempoMuestreo.Text = "7"
                                                            c.chkFinAutonomia.Checked = True
                                                            c.chkFalloEntrada.Checked = True
                                                            c.txtTiempoDesdeFalloEntrada.Text = "45"
@@ -206,7 +206,7 @@ Public Class PruebasPrincipal
                          Dim strAntes As String = File.ReadAllText(strFichero)
                          AlAbrirse("frmConfiguracion", Sub(d)
                                                            Dim c = CType(d, frmConfiguracion)
-                                                           c.txtTiempoPooling.Text = "9"
+                                                           c.txtTiempoMuestreo.Text = "9"
                                                            c.Cancel_Button.PerformClick()
                                                        End Sub)
                          f.ConfiguraciónToolStripMenuItem.PerformClick()
@@ -225,7 +225,7 @@ Public Class PruebasPrincipal
                          Dim bolAceptado As Boolean = True
                          AlAbrirse("frmConfiguracion", Sub(d)
                                                            Dim c = CType(d, frmConfiguracion)
-                                                           c.txtTiempoPooling.Text = "7"
+                                                           c.txtTiempoMuestreo.Text = "7"
                                                            AlAbrirse("MessageBoxForm", Sub(a)
                                                                                            strAviso = a.Text
                                                                                            a.Close()
@@ -251,18 +251,18 @@ Public Class PruebasPrincipal
                                             GetType(Windows.Forms.Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {e})
                                             Return e.Handled
                                         End Function
-                         For Each t In {c.txtTiempoPooling, c.txtTiempoDesdeFalloEntrada, c.txtTiempoDesdeBatBaja}
+                         For Each t In {c.txtTiempoMuestreo, c.txtTiempoDesdeFalloEntrada, c.txtTiempoDesdeBatBaja}
                              Assert.True(objTecla(t, "a"c))
                              Assert.False(objTecla(t, "5"c))
                              Assert.False(objTecla(t, ChrW(8)))
                          Next
                          c.chkFalloEntrada.Checked = True
                          c.chkBateriaBaja.Checked = True
-                         c.txtTiempoPooling.Text = ""
+                         c.txtTiempoMuestreo.Text = ""
                          c.txtTiempoDesdeFalloEntrada.Text = "0"
                          c.txtTiempoDesdeBatBaja.Text = "30"
                          c.ValidateChildren()
-                         Assert.Equal("Introduzca el valor", c.ErrorProvider1.GetError(c.txtTiempoPooling))
+                         Assert.Equal("Introduzca el valor", c.ErrorProvider1.GetError(c.txtTiempoMuestreo))
                          Assert.Equal("Introduzca un valor mayor que cero", c.ErrorProvider1.GetError(c.txtTiempoDesdeFalloEntrada))
                          Assert.Equal("", c.ErrorProvider1.GetError(c.txtTiempoDesdeBatBaja))
                      End Using
@@ -303,7 +303,7 @@ Public Class PruebasPrincipal
     Public Sub Bandeja_MinimizarOcultaYMostrarDevuelveLaVentana()
         Dim intAntes As Integer = Inicios()
         ConPrincipal(Sub(f, sai)
-                         f.ToolStripMenuItem3.PerformClick()
+                         f.MinimizarToolStripMenuItem.PerformClick()
                          Assert.False(f.Visible)
                          Assert.True(f.NotifyIcon1.Visible)
                          f.MostrarToolStripMenuItem.PerformClick()
