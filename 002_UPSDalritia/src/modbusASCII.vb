@@ -171,7 +171,7 @@ Class modbusASCII
     ''' </summary>
     Private Function LRCCorrecto(ByVal strCadena As String) As Boolean
         Dim intSuma As Integer = 0
-        Dim strTrama As String = strCadena.TrimEnd(ChrW(13))
+        Dim strTrama As String = strCadena.TrimEnd(ControlChars.Cr)
         For i As Integer = 1 To strTrama.Length - 2 Step 2
             intSuma += Convert.ToInt32(strTrama.Substring(i, 2), 16)
         Next
