@@ -105,7 +105,7 @@ Public NotInheritable Class ExpresionesRegularesHelper
         If Not String.IsNullOrEmpty(pstrFecha) Then
             ' The whole text must be dd/MM/yyyy and a real date, so "99/99/9999" and "on
             ' 01/02/2020" both fail.
-            Dim objRegEx As Regex = New Regex(("^[0-9]{2}/[0-9]{2}/[0-9]{4}$"))
+            Dim objRegEx As Regex = New Regex("^[0-9]{2}/[0-9]{2}/[0-9]{4}$")
             bolValida = objRegEx.IsMatch(pstrFecha) AndAlso Date.TryParseExact(pstrFecha, "dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Nothing)
         End If
 
@@ -256,7 +256,7 @@ Public NotInheritable Class ExpresionesRegularesHelper
         Dim oRegexNumero As Regex
         Dim bolResultado As Boolean = False
 
-        oRegexNumero = New Regex(("[0-9]{8}[A-Za-z]"))
+        oRegexNumero = New Regex("[0-9]{8}[A-Za-z]")
 
         ' Uppercasing first lets a lowercase "x" prefix be removed. "X" is removed; "Y" and "Z"
         ' stand for the digits 1 and 2.
@@ -278,7 +278,7 @@ Public NotInheritable Class ExpresionesRegularesHelper
         ' and the letter from the last one. The expected letter is the table entry at number Mod
         ' 23: 12345678 Mod 23 = 14, so it is the entry at index 14.
         If (oRegexNumero.Match(pstrNif).Success) Then
-            bolResultado = ("TRWAGMYFPDXBNJZSQVHLCKE".Chars(CInt(Long.Parse(pstrNif.Substring(0, 8), Globalization.CultureInfo.CurrentCulture)) Mod 23).ToString() = pstrNif.Substring(pstrNif.Length - 1).ToString().ToUpper(Globalization.CultureInfo.CurrentCulture))
+            bolResultado = ("TRWAGMYFPDXBNJZSQVHLCKE".Chars(CInt(Long.Parse(pstrNif.Substring(0, 8), Globalization.CultureInfo.CurrentCulture)) Mod 23).ToString() = pstrNif.Substring(pstrNif.Length - 1).ToUpper(Globalization.CultureInfo.CurrentCulture))
         End If
 
         Return bolResultado

@@ -118,7 +118,6 @@ Public Class Funciones
             If valor.IsNull Then
                 Return Nothing
             Else
-                valor = CType(r(nombre), Data.SqlTypes.SqlGuid)
                 Return valor.Value
             End If
         Else
@@ -163,7 +162,6 @@ Public Class Funciones
             If valor.IsNull Then
                 Return Nothing
             Else
-                valor = CType(r, Data.SqlTypes.SqlGuid)
                 Return valor.Value
             End If
         Else
@@ -290,7 +288,6 @@ Public Class Funciones
         ' Encoding.Default is the system ANSI code page, so the same bytes can decode differently
         ' on machines with different regional settings. Passing Nothing throws
         ' ArgumentNullException.
-        stResultado = Nothing
         ' Con codificación por defecto ANSI.
         stResultado = System.Text.Encoding.Default.GetString(Bytes)
         Return stResultado
@@ -404,11 +401,9 @@ Public Class Funciones
 
     Public Shared Function MemoryStreamToString(ByVal oStream As MemoryStream) As String
         Dim stResultado As String = Nothing
-        Dim Encod As System.Text.ASCIIEncoding = Nothing
 
         Try
             If Not oStream Is Nothing Then
-                Encod = New System.Text.ASCIIEncoding()
                 ' Position is reset so the whole content is read, wherever the caller left it.
                 ' Disposing the StreamReader also closes oStream, so the caller cannot use it
                 ' afterwards. StreamReader decodes as UTF-8 unless a byte order mark says
@@ -569,7 +564,7 @@ Public Class Funciones
                 If Not pstrResultado Is Nothing Then
                     ' Output is read to the end before WaitForExit. Waiting first could block once
                     ' the child fills the output pipe.
-                    If Not pbolShellSistema Then pstrResultado = .StandardOutput.ReadToEnd.ToString
+                    If Not pbolShellSistema Then pstrResultado = .StandardOutput.ReadToEnd
                     .WaitForExit()
                 End If
             End With
@@ -680,7 +675,6 @@ Public Class Funciones
         Dim sbResultado As System.Text.StringBuilder = Nothing
         Dim strDelimitador As String = Environment.NewLine
 
-        strDelimitador = Environment.NewLine
         If Not ex Is Nothing Then
             sbResultado = New System.Text.StringBuilder()
             With sbResultado

@@ -298,16 +298,16 @@ Public NotInheritable Class TrazaLog
             While True
                 If (mintAlmacenamiento > 0) Then
                     Dim dtlbusqueda As Date = DateTime.Now.Subtract(TimeSpan.FromDays(mintAlmacenamiento))
-                    Dim str As String
+                    Dim strFichero As String
                     ' An empty backup folder makes GetFiles throw, which logs the error and ends
                     ' the thread.
-                    For Each str In Directory.GetFiles(mstrPathBackup, mstrNombreFicheroU + " *.txt")
+                    For Each strFichero In Directory.GetFiles(mstrPathBackup, mstrNombreFicheroU + " *.txt")
                         ' Full paths are compared as strings. This orders by date because the
                         ' yyyy-MM-dd stamp sorts lexically. With 15 days of retention, a copy from
                         ' 16 days ago sorts before the cutoff and is deleted.
-                        If (CType(str, String) < CType(Path.Combine(mstrPathBackup, mstrNombreFicheroU + dtlbusqueda.ToString(" yyyy-MM-dd 00-00-00") + ".txt"), String)) Then
-                            Log("Fichero Log borrado: " + str.ToString())
-                            File.Delete(str)
+                        If (strFichero < Path.Combine(mstrPathBackup, mstrNombreFicheroU + dtlbusqueda.ToString(" yyyy-MM-dd 00-00-00") + ".txt")) Then
+                            Log("Fichero Log borrado: " + strFichero)
+                            File.Delete(strFichero)
                             Thread.Sleep(TimeSpan.FromSeconds(2))
                         End If
                     Next
