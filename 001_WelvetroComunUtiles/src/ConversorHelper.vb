@@ -999,10 +999,10 @@ Public NotInheritable Class ConversorHelper
 
             '  Nos creamos las columnas en el DataTable el tamaño es menor que 1 cuando es un type object
             ' o una propiedad que está declarada sin tipo, se trata de variables dinámicas
-            For Each propertieName As PropertyDescriptor In pdscProperties
+            For Each pdsPropiedad As PropertyDescriptor In pdscProperties
                 ' Obtenemos el tipo que declara el objeto. Si es un tipo Nullable
                 ' usamos su tipo subyacente como tipo de la columna
-                dstRet.Columns.Add(propertieName.Name, If(Nullable.GetUnderlyingType(propertieName.PropertyType), propertieName.PropertyType))
+                dstRet.Columns.Add(pdsPropiedad.Name, If(Nullable.GetUnderlyingType(pdsPropiedad.PropertyType), pdsPropiedad.PropertyType))
             Next
 
             ' Primero transformaríamos los datos del IList en el que hemos línea a línea
@@ -1012,18 +1012,18 @@ Public NotInheritable Class ConversorHelper
                     Dim dtrFila As DataRow = dstRet.NewRow()
 
                     ' Miramos el tipo de objeto que es el elemento de la lista
-                    For Each propertieName As PropertyDescriptor In pdscProperties
+                    For Each pdsPropiedad As PropertyDescriptor In pdscProperties
                         ' Convertimos el objeto y lo metemos en el data table, para ello primero necsitamos 
                         ' Recuperar de la lista el propertie que hemos definido en la cabecera
                         Try
                             ' A property that returns Nothing is stored as DBNull, since typed
                             ' columns reject Nothing. A getter that throws also yields DBNull for
                             ' that cell only; the row is still added.
-                            dtrFila(propertieName.Name) = If(propertieName.GetValue(elementoLista), DBNull.Value)
+                            dtrFila(pdsPropiedad.Name) = If(pdsPropiedad.GetValue(elementoLista), DBNull.Value)
                         Catch objException As Exception
                             ' En el caso de que no se pueda obtener esta propiedad del objeto
                             ' ponemos DBNull a la fila
-                            dtrFila(propertieName.Name) = DBNull.Value
+                            dtrFila(pdsPropiedad.Name) = DBNull.Value
                         End Try
                     Next
 
@@ -1045,12 +1045,11 @@ Public NotInheritable Class ConversorHelper
     Public Shared Function ListToDataView(Of T)(ByVal pcolLista As IList(Of T)) As DataView
         Dim dtvResultado As DataView = Nothing
         ' Transformamos la lista a DataTable y obtenemos su DefaultView que es un dataview
-        Dim dstProductos As New DataTable
-        dstProductos = ConversorHelper.ListToDataTable(Of T)(pcolLista)
+        Dim dstTabla As DataTable = ConversorHelper.ListToDataTable(Of T)(pcolLista)
         ' A null or empty list returns Nothing rather than an empty view, so callers must check
         ' for Nothing.
-        If dstProductos IsNot Nothing AndAlso dstProductos.Rows.Count > 0 Then
-            dtvResultado = dstProductos.DefaultView
+        If dstTabla IsNot Nothing AndAlso dstTabla.Rows.Count > 0 Then
+            dtvResultado = dstTabla.DefaultView
         End If
 
         Return dtvResultado

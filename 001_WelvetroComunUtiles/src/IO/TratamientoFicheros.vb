@@ -297,10 +297,10 @@ Namespace IO
         ''' </remarks>
         ''' -----------------------------------------------------------------------------
         Friend Shared Function ResolveOrCreateRollingFile(ByVal pathToReplace As String) As String
-            ' Path.Combine returns strPack unchanged when it is already rooted, so an absolute
+            ' Path.Combine returns strRuta unchanged when it is already rooted, so an absolute
             ' pattern does not get BaseDirectory prepended.
-            Dim strPack As String = ReplacePattern(pathToReplace)
-            Dim fi As New FileInfo(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, strPack))
+            Dim strRuta As String = ReplacePattern(pathToReplace)
+            Dim fi As New FileInfo(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, strRuta))
             Dim di As New DirectoryInfo(fi.DirectoryName)
 
             If Not di.Exists Then

@@ -394,8 +394,8 @@ Namespace Log
         Public Shared Function ResolveOrCreateRollingFile(ByVal pathToReplace As String) As String
             ' Same logic as TratamientoFicheros.ResolveOrCreateRollingFile, but Public here
             ' instead of Friend.
-            Dim strPack As String = ReplacePattern(pathToReplace)
-            Dim fi As New FileInfo(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, strPack))
+            Dim strRuta As String = ReplacePattern(pathToReplace)
+            Dim fi As New FileInfo(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, strRuta))
             Dim di As New DirectoryInfo(fi.DirectoryName)
 
             If Not di.Exists Then

@@ -136,45 +136,44 @@ Namespace Sort
       Return True
     End Function
 
-    Friend Shared Sub BindSortProperties(ByVal pstrPropiedadesOrden() As SortProperty, ByVal pobjTipo As Type)
+    Friend Shared Sub BindSortProperties(ByVal pobjPropiedadesOrden() As SortProperty, ByVal pobjTipo As Type)
       Dim lobjPropiedad As PropertyInfo
-      Dim mstrNombre As String
+      Dim lstrNombre As String
       Dim lobjCampo As FieldInfo
-      Dim lobjFlags As BindingFlags = Nothing
-      lobjFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+      Dim lobjFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
-      If pstrPropiedadesOrden Is Nothing Then
+      If pobjPropiedadesOrden Is Nothing Then
         ' The replacement is local to this call. An empty or missing list means the objects are
         ' sorted as a whole, so the element type itself must be comparable.
-        pstrPropiedadesOrden = New SortProperty() {}
+        pobjPropiedadesOrden = New SortProperty() {}
         ' Ordenar por los elementos del tipo.
       End If
-      If pstrPropiedadesOrden.Length > 0 Then
+      If pobjPropiedadesOrden.Length > 0 Then
         ' Elements are changed in place through the array index, so the caller's array receives
         ' the bound members. Copying an element into a local first would lose the binding.
-        For lint As Integer = 0 To pstrPropiedadesOrden.Length - 1
-          mstrNombre = pstrPropiedadesOrden(lint).Nombre
+        For lint As Integer = 0 To pobjPropiedadesOrden.Length - 1
+          lstrNombre = pobjPropiedadesOrden(lint).Nombre
           ' Properties are looked up before fields, so a property wins over a field of the same
           ' name. Non-public members are found as well.
-          lobjPropiedad = pobjTipo.GetProperty(mstrNombre, BindingFlags.GetProperty Or lobjFlags)
+          lobjPropiedad = pobjTipo.GetProperty(lstrNombre, BindingFlags.GetProperty Or lobjFlags)
           If lobjPropiedad IsNot Nothing Then
-            pstrPropiedadesOrden(lint).Tipo = lobjPropiedad.PropertyType
+            pobjPropiedadesOrden(lint).Tipo = lobjPropiedad.PropertyType
             ' A property sets only Metodo and a field sets only Campo, so each bound element has
             ' exactly one of the two set.
-            pstrPropiedadesOrden(lint).Metodo = lobjPropiedad.GetGetMethod(True)
+            pobjPropiedadesOrden(lint).Metodo = lobjPropiedad.GetGetMethod(True)
           Else
-            lobjCampo = pobjTipo.GetField(mstrNombre, BindingFlags.GetField Or lobjFlags)
+            lobjCampo = pobjTipo.GetField(lstrNombre, BindingFlags.GetField Or lobjFlags)
             If lobjCampo IsNot Nothing Then
-              pstrPropiedadesOrden(lint).Tipo = lobjCampo.FieldType
-              pstrPropiedadesOrden(lint).Campo = lobjCampo
+              pobjPropiedadesOrden(lint).Tipo = lobjCampo.FieldType
+              pobjPropiedadesOrden(lint).Campo = lobjCampo
             Else
-              Throw New ArgumentException("Ninguna propiedad publica o campo denominado """ & mstrNombre & """ fue encontrado en el tipo """ & Convert.ToString(pobjTipo.FullName) & """.")
+              Throw New ArgumentException("Ninguna propiedad publica o campo denominado """ & lstrNombre & """ fue encontrado en el tipo """ & pobjTipo.FullName & """.")
             End If
           End If
         Next
       Else
         If Not IsComparable(pobjTipo) Then
-          Throw New NotSupportedException("El tipo """ & Convert.ToString(pobjTipo.FullName) & """ no implementa IComparable, IComparable<T> no es Nullable<T>.")
+          Throw New NotSupportedException("El tipo """ & pobjTipo.FullName & """ no implementa IComparable, IComparable<T> no es Nullable<T>.")
         End If
       End If
     End Sub

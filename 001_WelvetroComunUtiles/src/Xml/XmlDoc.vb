@@ -142,13 +142,13 @@ Namespace Xml
             Try
                 mstrErrorValidacion = Nothing
 
-                Dim unnaSchemaSet As New XmlSchemaSet
+                Dim colEsquemas As New XmlSchemaSet
                 ' Add reads and compiles the schema now, so a missing or unreadable schema file
                 ' fails here before the XML file is opened. Nothing takes the schema's own
                 ' targetNamespace.
-                unnaSchemaSet.Add(Nothing, pstrEsquemaXsd)
+                colEsquemas.Add(Nothing, pstrEsquemaXsd)
 
-                objReaderConfiguracion = CrearCaracteristicasValidacion(unnaSchemaSet)
+                objReaderConfiguracion = CrearCaracteristicasValidacion(colEsquemas)
 
                 CargarFicheroXML(pstrFicheroXml, objReaderConfiguracion)
 

@@ -355,7 +355,7 @@ Namespace Seguridad.Criptografia
         Public Function Desencriptar(ByVal pstrTexto As String,
                                      ByVal pstrClavePublica As String) As String
 
-            Dim strTextoEncriptado As String = Nothing
+            Dim strTextoDesencriptado As String = Nothing
             Dim objCodificacion As UTF8Encoding = Nothing
             Dim arrTextoEnBytes() As Byte = Nothing
             Dim arrDesencriptado() As Byte = Nothing
@@ -369,19 +369,19 @@ Namespace Seguridad.Criptografia
                         'Creo la codificacion
                         objCodificacion = New UTF8Encoding
 
-                        Using objAsiometrico As RSACryptoServiceProvider = Me.CrearAlgoritmoAsimetrico()
+                        Using objAsimetrico As RSACryptoServiceProvider = Me.CrearAlgoritmoAsimetrico()
 
                             'Establezco los parametros
-                            objAsiometrico.FromXmlString(pstrClavePublica)
+                            objAsimetrico.FromXmlString(pstrClavePublica)
 
                             'Transformo la cadena en bytes
                             arrTextoEnBytes = Convert.FromBase64String(pstrTexto)
 
                             'Desencripto cadena
-                            arrDesencriptado = DesencriptarEnBloques(objAsiometrico, arrTextoEnBytes)
+                            arrDesencriptado = DesencriptarEnBloques(objAsimetrico, arrTextoEnBytes)
 
                             'Transformo array a cadena
-                            strTextoEncriptado = objCodificacion.GetString(arrDesencriptado)
+                            strTextoDesencriptado = objCodificacion.GetString(arrDesencriptado)
 
                         End Using
 
@@ -412,7 +412,7 @@ Namespace Seguridad.Criptografia
 
             End Try
 
-            Return strTextoEncriptado
+            Return strTextoDesencriptado
 
         End Function
 
@@ -429,7 +429,7 @@ Namespace Seguridad.Criptografia
         Public Function DesencriptarFichero(ByVal pstrFichero As String,
                                             ByVal pstrClavePublica As String) As String
 
-            Dim strTextoEncriptado As String = Nothing
+            Dim strTextoDesencriptado As String = Nothing
             Dim objCodificacion As UTF8Encoding = Nothing
             Dim arrFichero() As Byte = Nothing
             Dim arrDesencriptado() As Byte = Nothing
@@ -450,16 +450,16 @@ Namespace Seguridad.Criptografia
 
                         End Using
 
-                        Using objAsiometrico As RSACryptoServiceProvider = Me.CrearAlgoritmoAsimetrico()
+                        Using objAsimetrico As RSACryptoServiceProvider = Me.CrearAlgoritmoAsimetrico()
 
                             'Establezco claves publicas
-                            objAsiometrico.FromXmlString(pstrClavePublica)
+                            objAsimetrico.FromXmlString(pstrClavePublica)
 
                             'Desencripto el fichero
-                            arrDesencriptado = DesencriptarEnBloques(objAsiometrico, arrFichero)
+                            arrDesencriptado = DesencriptarEnBloques(objAsimetrico, arrFichero)
 
                             'Paso de array a cadena
-                            strTextoEncriptado = objCodificacion.GetString(arrDesencriptado)
+                            strTextoDesencriptado = objCodificacion.GetString(arrDesencriptado)
 
                         End Using
 
@@ -494,7 +494,7 @@ Namespace Seguridad.Criptografia
 
             End Try
 
-            Return strTextoEncriptado
+            Return strTextoDesencriptado
 
         End Function
 
@@ -509,7 +509,7 @@ Namespace Seguridad.Criptografia
 
             Dim objCodificacion As UTF8Encoding = Nothing
             Dim arrTextoEnBytes() As Byte = Nothing
-            Dim arrEncriptado() As Byte = Nothing
+            Dim arrFirma() As Byte = Nothing
             Dim strFirma As String = Nothing
 
             Try
@@ -543,7 +543,7 @@ Namespace Seguridad.Criptografia
                                 mobjParametrosRSA = Parametros(Of RSAParameters).Instancia()
 
                                 'Realizo la firma de los datos
-                                arrEncriptado = DirectCast(objAsimetrico, RSACryptoServiceProvider).SignData(arrTextoEnBytes,
+                                arrFirma = DirectCast(objAsimetrico, RSACryptoServiceProvider).SignData(arrTextoEnBytes,
                                                                                                              CrearHash())
 
 
@@ -559,7 +559,7 @@ Namespace Seguridad.Criptografia
                                 mobjParametrosDSA = Parametros(Of DSAParameters).Instancia()
 
                                 'Realizo la firma de lso datos
-                                arrEncriptado = DirectCast(objAsimetrico, DSACryptoServiceProvider).SignData(arrTextoEnBytes)
+                                arrFirma = DirectCast(objAsimetrico, DSACryptoServiceProvider).SignData(arrTextoEnBytes)
 
                             Case EAlgoritmoAsimetrico.Ninguno
 
@@ -570,7 +570,7 @@ Namespace Seguridad.Criptografia
                     End Using
 
                     'Transformo a cadena
-                    strFirma = Convert.ToBase64String(arrEncriptado)
+                    strFirma = Convert.ToBase64String(arrFirma)
 
                 Else
 
