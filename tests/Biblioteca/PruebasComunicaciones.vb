@@ -7,7 +7,7 @@ Imports Welvetro.Comun.Utiles.IO.Puertos
 Imports Welvetro.Comun.Utiles.Mail
 
 ''' <summary>
-''' Puerto serie sobre un pseudo-terminal y correo contra un servidor SMTP local (L12, L17).
+''' Puerto serie sobre un pseudo-terminal y correo contra un servidor SMTP local.
 ''' </summary>
 Public Class PruebasComunicaciones
 

@@ -6,7 +6,7 @@ Imports Welvetro.Comun.Utiles
 Imports Welvetro.Comun.Utiles.Sort
 
 ''' <summary>
-''' Conversiones, validaciones, errores, registros de datos, procesos, hora y ordenación (L1-L11).
+''' Conversiones, validaciones, errores, registros de datos, procesos, hora y ordenación.
 ''' </summary>
 Public Class PruebasConversiones
 

@@ -5,7 +5,7 @@ Imports Welvetro.Comun.Utiles.Log
 
 ''' <summary>
 ''' Ficheros y su rotado, el listener con rotado de la configuración, la traza por niveles y el log
-''' simple (L13-L16).
+''' simple.
 ''' </summary>
 Public Class PruebasLog
 

@@ -55,7 +55,7 @@ Public Class OtroProcesoDePrueba
 End Class
 
 ''' <summary>
-''' Carga dinámica de procesos y su configuración en XML (L25, L26).
+''' Carga dinámica de procesos y su configuración en XML.
 ''' </summary>
 Public Class PruebasProcesos
 

@@ -1,7 +1,7 @@
 Imports Welvetro.Comun.Utiles.Scheduled
 
 ''' <summary>
-''' Programaciones: próximas ejecuciones de cada tipo (L27). 2026-01-01 es jueves.
+''' Programaciones: próximas ejecuciones de cada tipo. 2026-01-01 es jueves.
 ''' </summary>
 Public Class PruebasProgramaciones
 

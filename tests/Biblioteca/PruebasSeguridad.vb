@@ -3,7 +3,7 @@ Imports System.Security.Cryptography
 Imports Welvetro.Comun.Utiles.Seguridad.Criptografia
 
 ''' <summary>
-''' Claves, cifrado RSA, hashes y firmas (L20-L23).
+''' Claves, cifrado RSA, hashes y firmas.
 ''' </summary>
 Public Class PruebasSeguridad
 

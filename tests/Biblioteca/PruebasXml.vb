@@ -2,7 +2,7 @@ Imports System.IO
 Imports Welvetro.Comun.Utiles.Xml
 
 ''' <summary>
-''' Objetos a XML y vuelta, y comprobaciones de XML con DTD y XSD (L18, L19).
+''' Objetos a XML y vuelta, y comprobaciones de XML con DTD y XSD.
 ''' </summary>
 Public Class PruebasXml
 
